@@ -1,0 +1,477 @@
+Option Strict Off
+Option Explicit On 
+
+Imports System
+Imports System.IO
+Imports System.Windows.Forms
+Imports System.Drawing
+Imports LMWebCreatorCommon
+
+Public Class FormSelectAnim
+
+    Public Sub New(ByVal kern As LMHypKernelWrp11.CLMKernel)
+        MyBase.New()
+        InitializeComponent()
+        m_kernel = kern
+        LoadWindowState()
+        If LMWebCreatorCommon.CoreCtx.IsMobile Then
+            Dim F As New FileInfo(Application.ExecutablePath)
+            Me.Icon = New Icon(F.Directory.FullName & "\mobile.ico")
+        End If
+        LMWebCreatorKernelRes11.VBHelpers.LMInitControls(Me.Controls, m_kernel)
+    End Sub
+
+    Private NbLML As Integer
+    Private m_blnInitDone As Boolean = False
+    Private m_kernel As LMHypKernelWrp11.CLMKernel
+
+    Public Categories As Collection
+
+    Public AnimSelect As LibAnim
+
+    ''' <summary>
+    ''' One animation entry; Thumbnail and Filename hold absolute paths after loading.
+    ''' </summary>
+    Public Class LibAnim
+        Public Description As String
+        Public Thumbnail As String
+        Public Filename As String
+    End Class
+
+    ''' <summary>
+    ''' One library file; ListObjects holds its LibAnim items.
+    ''' </summary>
+    Public Class Categorie
+        Public name As String
+        Public read_only As Boolean
+        Public removable As Boolean
+        Public LibFilename As String
+        Public Filename As String
+        Public Thumbnail As String
+        Public ListObjects As New Collection
+    End Class
+
+    Private apppath As String
+
+    ''' <summary>
+    ''' Activated fires each time the form regains focus, so loading runs only once. apppath is set
+    ''' here, and the timer does nothing until then.
+    ''' </summary>
+    Protected Overrides Sub OnActivated(ByVal e As System.EventArgs)
+        If m_blnInitDone Then Exit Sub
+
+        Dim F As New FileInfo(Application.ExecutablePath)
+        apppath = F.Directory.FullName & "\"
+
+        LoadLibFiles()
+        UpdateListCategories()
+
+        m_blnInitDone = True
+
+    End Sub
+
+    Private Sub RefreshDlg()
+        LoadLibFiles()
+        UpdateListCategories()
+        BuildImageList()
+        UpdateListView()
+    End Sub
+
+    Private Sub BuildImageList()
+        ImageList.Images.Clear()
+        If ListBoxCategories.SelectedIndex < 0 Then Exit Sub
+
+        Dim i As Object
+        Dim CatIndex As Categorie
+        ' Collection is 1-based, so list index 0 maps to item 1.
+        CatIndex = Categories.Item(ListBoxCategories.SelectedIndex + 1)
+
+        For i = 1 To CatIndex.ListObjects.Count
+            Dim obj As LibAnim
+            obj = CatIndex.ListObjects.Item(i)
+            Dim img As Bitmap
+            If obj.Thumbnail = "" Then
+                img = Bitmap.FromFile(apppath & "Lib\Materials\Anims\notfound.bmp")
+            Else
+				Try
+					img = Bitmap.FromFile(obj.Thumbnail)
+				Catch ex As Exception
+					img = Bitmap.FromFile(apppath & "Lib\Materials\Anims\notfound.bmp")
+				End Try
+            End If
+            ' Copying through GetThumbnailImage at full size gives an image independent of the
+            ' file, so img can be disposed right after and the file lock that Bitmap.FromFile
+            ' holds is released.
+            ImageList.Images.Add(img.GetThumbnailImage(img.Size.Width, img.Size.Height, Nothing, IntPtr.Zero))
+            img.Dispose()
+            img = Nothing
+        Next
+    End Sub
+
+    Private Sub UpdateListCategories()
+        ListBoxCategories.Items.Clear()
+        ListBoxCategories.BeginUpdate()
+        Dim cat As Categorie
+        For Each cat In Categories
+            ListBoxCategories.Items.Add(cat.name)
+        Next
+        ListBoxCategories.EndUpdate()
+
+        Dim slab As String
+        ' Reselects the category last stored under LMLDescription; if it isn't found, the first
+        ' category is selected.
+        m_kernel.GetApplicationData("LMLDescription", slab)
+        ListBoxCategories.SelectedItem = slab
+
+        If ListBoxCategories.Items.Count > 0 And ListBoxCategories.SelectedIndex < 0 Then ListBoxCategories.SelectedIndex = 0
+    End Sub
+
+    Private Sub UpdateListView()
+        ListView.Items.Clear()
+        If ListBoxCategories.SelectedIndex < 0 Then Exit Sub
+
+        Dim lvitem As ListViewItem
+        Dim i As Integer
+        Dim CatIndex As Categorie
+        ' Collection is 1-based, so list index 0 maps to item 1.
+        CatIndex = Categories.Item(ListBoxCategories.SelectedIndex + 1)
+
+        ListView.BeginUpdate()
+        For i = 1 To CatIndex.ListObjects.Count
+            Dim obj As LibAnim
+            obj = CatIndex.ListObjects.Item(i)
+            lvitem = ListView.Items.Add(obj.Description)
+            lvitem.Tag = obj
+            ' The image index relies on BuildImageList having added one image per item in the same
+            ' order, so BuildImageList must run before this method.
+            lvitem.ImageIndex = i - 1
+        Next i
+        ListView.EndUpdate()
+    End Sub
+
+    ''' <summary>
+    ''' Reads one library file: a header block (name, a type line that must contain "Anims", a flags
+    ''' line, an optional thumbnail), then an "Anims {" block holding items of description,
+    ''' thumbnail and file lines, separated by one line each and closed by "}". Files that don't
+    ''' match are ignored.
+    ''' </summary>
+    Private Sub LoadFile(ByVal libfilename As String)
+        Dim FrameWork As New StreamReader(libfilename, System.Text.Encoding.UTF8)
+
+
+        Try
+            Dim buf As String
+            buf = FrameWork.ReadLine
+            buf = buf.Trim
+            If buf <> "Description {" Then
+                FrameWork.Close()
+                Exit Sub
+            End If
+            Dim slab As String
+            Dim slab2 As String
+            slab = FrameWork.ReadLine.Trim
+            slab2 = FrameWork.ReadLine.Trim
+
+            If InStr(slab2, "Anims") <= 0 Then
+                FrameWork.Close()
+                Exit Sub
+            End If
+
+            Dim ro, re As Boolean
+            ro = True
+            re = False
+
+            slab2 = FrameWork.ReadLine.Trim
+
+            ' The library stays read-only unless the flags line says Read_Write; only writable
+            ' libraries are saved back.
+            If InStr(slab2, "Read_Write") Then
+                ro = False
+            End If
+
+            If InStr(slab2, "Removable") Then
+                re = True
+            End If
+
+            Dim category_thumbnail As String
+
+            category_thumbnail = FrameWork.ReadLine.Trim
+            ' A header with no thumbnail line goes straight to "}", which is treated as NULL.
+            If category_thumbnail = "}" Then
+                category_thumbnail = "NULL"
+            End If
+            category_thumbnail = PathUtilities.FileToAbsolutePath(apppath, category_thumbnail)
+
+
+            buf = ""
+            While FrameWork.EndOfStream = False
+                buf = FrameWork.ReadLine.Trim
+                If buf = "Anims {" Then
+                    Exit While
+                End If
+            End While
+
+            ' A file with no "Anims {" block, or with nothing after it, adds no category.
+            If FrameWork.EndOfStream = True Then
+                FrameWork.Close()
+                Exit Sub
+            End If
+
+            Dim cat As New Categorie
+            cat.name = slab
+            cat.read_only = ro
+            cat.removable = re
+            cat.Filename = libfilename
+            cat.Thumbnail = category_thumbnail
+            cat.ListObjects = New Collection
+            ' The category name is the collection key; a duplicate name throws here, the outer
+            ' Catch swallows it and that file adds nothing.
+            Categories.Add(cat, slab)
+
+            Dim objlab As LibAnim
+            While FrameWork.EndOfStream = False
+                objlab = New LibAnim
+                slab = FrameWork.ReadLine.Trim
+                If slab = "}" Then
+                    Exit While
+                End If
+                objlab.Description = slab
+                If objlab.Description = "NULL" Then
+                    objlab.Description = ""
+                End If
+
+                slab = FrameWork.ReadLine.Trim
+                If slab = "}" Then
+                    Exit While
+                End If
+
+                objlab.Thumbnail = slab
+                If objlab.Thumbnail = "NULL" Then
+                    objlab.Thumbnail = ""
+                End If
+
+                'Objlab thumnail is a filename
+                objlab.Thumbnail = PathUtilities.FileToAbsolutePath(apppath, objlab.Thumbnail)
+
+                objlab.Filename = PathUtilities.FileToAbsolutePath(apppath, FrameWork.ReadLine.Trim)
+
+
+                ' The line after each item is its separator; "}" there ends the list, and reading
+                ' past the end of the file also ends it.
+                cat.ListObjects.Add(objlab)
+				Try
+					slab = FrameWork.ReadLine.Trim
+					If slab = "}" Then
+						Exit While
+					End If
+				Catch ex As Exception
+					Exit While
+				End Try
+			End While
+		Catch ex As Exception
+		End Try
+
+
+        FrameWork.Close()
+    End Sub
+
+    Private Sub LoadLibFiles()
+        Categories = New Collection
+        ' default.lml is loaded first so its categories head the list; the loop below skips it.
+        LoadFile(apppath & "Lib\default.lml")
+
+        Dim AllLML() As String
+		Try
+
+			AllLML = Directory.GetFiles(apppath & "Lib\", "*.lml")
+			Dim lml As String
+			For Each lml In AllLML
+				If Not lml.ToLower.EndsWith("default.lml") Then
+					LoadFile(lml)
+				End If
+			Next
+		Catch ex As Exception
+
+		End Try
+        ' Holds the file count minus one, e.g. 3 files give 2; the timer compares against it.
+        NbLML = UBound(AllLML)
+    End Sub
+
+    ''' <summary>
+    ''' Rewrites every writable library from memory, overwriting the whole file. Empty fields are
+    ''' written as NULL so LoadFile reads them back as empty, and the blank line after each item is
+    ''' the separator LoadFile expects.
+    ''' </summary>
+    Private Sub SaveLibFiles()
+        If Categories Is Nothing Then Exit Sub
+        Dim cat As Categorie
+        For Each cat In Categories
+            If Not cat.read_only Then
+                Dim framework As StreamWriter
+                Dim libfile As String
+                libfile = cat.Filename
+				framework = New StreamWriter(libfile, False, System.Text.Encoding.UTF8)
+                framework.Write("Description {" & vbCrLf)
+                framework.Write(cat.name & vbCrLf)
+                framework.Write("Anims" & vbCrLf)
+                framework.Write("Read_Write" & vbCrLf)
+                framework.Write(cat.Thumbnail & vbCrLf)
+                framework.Write("}" & vbCrLf)
+                framework.Write(vbCrLf)
+                framework.Write("Anims {" & vbCrLf)
+                Dim i, num As Integer
+                num = cat.ListObjects.Count
+                Dim rel As String
+
+                For i = 1 To num
+                    Dim obj As LibAnim
+                    obj = cat.ListObjects.Item(i)
+                    If obj.Description = "" Then
+                        framework.Write("NULL" & vbCrLf)
+                    Else
+                        framework.Write(obj.Description & vbCrLf)
+                    End If
+                    If obj.Thumbnail = "" Then
+                        framework.Write("NULL" & vbCrLf)
+                    Else
+
+                        'thumbnail is a filename 
+                        rel = PathUtilities.FileToRelatifPath(apppath, obj.Thumbnail)
+                        framework.Write(rel & vbCrLf)
+
+                    End If
+
+                    rel = PathUtilities.FileToRelatifPath(apppath, obj.Filename)
+                    framework.Write(rel & vbCrLf)
+                    framework.Write(vbCrLf)
+                Next
+                framework.Write("}" & vbCrLf)
+                framework.Close()
+            End If
+        Next
+
+    End Sub
+
+    Private Sub butCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butCancel.Click
+        SaveWindowState()
+        Me.DialogResult = DialogResult.Cancel
+        Me.Close()
+    End Sub
+
+    Private Sub butOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butOK.Click
+		Dim m_ResMan As System.Resources.ResourceManager
+
+        m_ResMan = New System.Resources.ResourceManager("BrisaRo.strings", [GetType]().Assembly)
+
+        ' Exactly one item must be selected; Ctrl+A can select several.
+        If ListView.SelectedIndices.Count <> 1 Then
+            MsgBox(m_ResMan.GetString("RES_MUST_SINGLE_SEL"), MsgBoxStyle.Exclamation, m_ResMan.GetString("RES_ERROR"))
+            Exit Sub
+        End If
+        SaveWindowState()
+        Dim lvitem As ListViewItem
+        lvitem = ListView.FocusedItem
+        If Not lvitem Is Nothing Then
+            Dim obj As LibAnim
+            obj = lvitem.Tag
+
+			Dim dlgcopy As LMWebCreatorKernelRes11.VBHelpers
+            dlgcopy = New LMWebCreatorKernelRes11.VBHelpers
+            Dim destFilename As String
+
+            Dim success As Boolean
+            success = dlgcopy.CopyFileSrcToDest(CType(Me.Parent, Form), m_kernel, "Videos", obj.Filename, destFilename)
+            ' On a failed copy the dialog stays open and AnimSelect is cleared.
+            If Not success Then
+                AnimSelect = Nothing
+                Exit Sub
+            End If
+            AnimSelect = New LibAnim()
+            AnimSelect.Filename = destFilename
+            AnimSelect.Description = obj.Description
+        End If
+
+        Me.DialogResult = DialogResult.OK
+        Me.Close()
+    End Sub
+
+    Private Sub FormSelectAnim_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+        Timer1.Stop()
+        ' Runs on both OK and Cancel, so label edits are saved either way.
+        SaveLibFiles()
+    End Sub
+
+    Private Sub ListBoxCategories_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBoxCategories.SelectedIndexChanged
+        BuildImageList()
+        UpdateListView()
+    End Sub
+
+    Private Sub ListView_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView.SelectedIndexChanged
+        If ListView.SelectedItems.Count = 0 Then Exit Sub
+
+    End Sub
+
+    Private Sub ListView_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView.DoubleClick
+        butOK_Click(Nothing, Nothing)
+    End Sub
+
+    Private Sub ListView_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles ListView.AfterLabelEdit
+        ' Label is Nothing when the edit was cancelled. The change stays in memory until the
+        ' libraries are saved.
+        If e.Label Is Nothing Then Exit Sub
+        Dim obj As LibAnim
+        obj = CType(ListView.Items(e.Item).Tag, LibAnim)
+        obj.Description = e.Label
+    End Sub
+
+    Private Sub ListView_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListView.KeyDown
+        Select Case e.KeyCode
+            Case Keys.A
+                If e.Control Then
+                    Dim i As ListViewItem
+                    For Each i In ListView.Items
+                        i.Selected = True
+                    Next
+                End If
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Enter and Escape go through the button handlers so the window state is saved on both paths.
+    ''' </summary>
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+        If keyData = Keys.Escape Then
+            butCancel_Click(Nothing, Nothing)
+            Return True
+        ElseIf keyData = Keys.Return Then
+            butOK_Click(Nothing, Nothing)
+            Return True
+        End If
+
+        Return MyBase.ProcessDialogKey(keyData)
+    End Function
+
+    Private Sub FormSelectAnim_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
+        SaveWindowState()
+    End Sub
+
+    Private m_loadingReg As Boolean = False
+    Private m_ResMan As New System.Resources.ResourceManager("BrisaRo.strings", Me.GetType().Assembly)
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+
+        If m_kernel Is Nothing Then Exit Sub
+
+        If apppath = "" Then Exit Sub
+        Dim AllLML() As String
+        AllLML = Directory.GetFiles(apppath & "Lib\", "*.lml")
+
+        ' Only a change in the number of .lml files triggers a reload. Edits are saved first,
+        ' because RefreshDlg rebuilds Categories from disk.
+        If NbLML = UBound(AllLML) Then Exit Sub
+        NbLML = UBound(AllLML)
+        SaveLibFiles()
+        RefreshDlg()
+
+    End Sub
+
+End Class

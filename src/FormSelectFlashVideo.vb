@@ -1,0 +1,496 @@
+Option Strict Off
+Option Explicit On
+Imports LMUtilRes11
+
+Public Class FormSelectFlashVideo
+    Inherits System.Windows.Forms.Form
+    Private NbLML As Integer
+    '
+    Private m_blnInitDone As Boolean = False
+    '
+    Private m_kernel As LMHypKernelWrp11.CLMKernel
+    '
+    Public Categories As Collection
+    Public FlashVideoSelect As LibFlashVideo
+    '
+    Private apppath As String
+    '
+    Private m_ResMan As New System.Resources.ResourceManager("BrisaRo.strings", Me.GetType().Assembly)
+    Private m_loadingReg As Boolean = False
+    Public Sub New(ByVal kern As LMHypKernelWrp11.CLMKernel)
+        MyBase.New()
+
+        '
+        'This call is required by the Windows Form Designer.
+        '
+        InitializeComponent()
+        '
+        m_kernel = kern
+        '
+        LoadWindowState()
+        '
+        If LMWebCreatorCommon.CoreCtx.IsMobile Then
+            Dim info As System.IO.FileInfo = New System.IO.FileInfo(Application.ExecutablePath)
+            Me.Icon = New System.Drawing.Icon(info.Directory.FullName & "\mobile.ico")
+        End If
+        LMWebCreatorKernelRes11.VBHelpers.LMInitControls(Me.Controls, m_kernel)
+        '
+    End Sub 'New
+    '
+    Protected Overrides Sub OnActivated(ByVal e As System.EventArgs)
+        ' OnActivated runs on every activation, so this flag loads the libraries only once.
+        ' apppath is first set here.
+        If Not m_blnInitDone Then
+            Dim info As System.IO.FileInfo = New System.IO.FileInfo(System.Windows.Forms.Application.ExecutablePath)
+            apppath = info.Directory.FullName & "\"
+            '
+            LoadLibFiles()
+            '
+            UpdateListCategories()
+            '
+            m_blnInitDone = True
+        End If
+    End Sub 'OnActivated
+    '
+    Private Sub RefreshDlg()
+        LoadLibFiles()
+        UpdateListCategories()
+        BuildImageList()
+        UpdateListView()
+    End Sub
+    '
+    Private Sub BuildImageList()
+        Dim ff As Categorie
+        Dim f As LibFlashVideo
+        Dim fi
+        Dim bitmap As System.Drawing.Bitmap
+        '
+        ImageList.Images.Clear()
+        If ListBoxCategories.SelectedIndex < 0 Then
+            Exit Sub
+        End If
+        ' Collection indexes start at 1 while ListBox indexes start at 0. The list box rows are
+        ' added in the same order as Categories, so the shifted index finds the same category.
+        ff = Categories.Item(ListBoxCategories.SelectedIndex + 1)
+        For fi = 1 To ff.ListObjects.Count
+            f = ff.ListObjects.Item(fi)
+            If f.Thumbnail = "" Then
+                bitmap = System.Drawing.Image.FromFile(apppath & "Lib\Materials\FlashVideos\notfound.bmp")
+            Else
+                Try
+                    bitmap = System.Drawing.Image.FromFile(f.Thumbnail)
+                Catch ex As Exception
+                    bitmap = System.Drawing.Image.FromFile(apppath & "Lib\Materials\FlashVideos\notfound.bmp")
+                End Try
+            End If
+            '
+            ImageList.Images.Add(bitmap.GetThumbnailImage(bitmap.Size.Width, bitmap.Size.Height, Nothing, System.IntPtr.Zero))
+
+            ' GetThumbnailImage returns a separate image, so the source bitmap can be disposed
+            ' here. Disposing also releases the file that FromFile keeps open.
+            bitmap.Dispose()
+            bitmap = Nothing
+
+        Next fi
+    End Sub
+    '
+    Private Sub UpdateListCategories()
+        Dim ff As Categorie
+        Dim CategorySelected As String
+
+        ListBoxCategories.Items.Clear()
+        ListBoxCategories.BeginUpdate()
+        For Each ff In Categories
+            ListBoxCategories.Items.Add(ff.name)
+        Next ff
+        ListBoxCategories.EndUpdate()
+        '
+        m_kernel.GetApplicationData("LMLDescription", CategorySelected)
+        ListBoxCategories.SelectedItem = CategorySelected
+        If ListBoxCategories.Items.Count > 0 And ListBoxCategories.SelectedIndex < 0 Then
+            ListBoxCategories.SelectedIndex = 0
+        End If
+    End Sub
+    '
+    Private Sub UpdateListView()
+        Dim objListView As System.Windows.Forms.ListViewItem
+        Dim LibItem As LibFlashVideo
+        Dim ff As Categorie
+        Dim fi1 As Integer
+        Dim fi As Integer
+        '
+        ListView.Items.Clear()
+        If ListBoxCategories.SelectedIndex < 0 Then
+            Exit Sub
+        End If
+        '
+        ff = Categories.Item(ListBoxCategories.SelectedIndex + 1)
+        '
+        ListView.BeginUpdate()
+        fi1 = ff.ListObjects.Count
+        For fi = 1 To fi1
+            LibItem = ff.ListObjects.Item(fi)
+            objListView = ListView.Items.Add(LibItem.Description)
+            objListView.Tag = LibItem
+            ' This assumes BuildImageList has already filled ImageList in the same item order, so
+            ' BuildImageList must run before UpdateListView. Clip 1 uses image 0, clip 2 uses
+            ' image 1.
+            objListView.ImageIndex = fi - 1
+        Next fi
+        ListView.EndUpdate()
+    End Sub
+    '
+    Private Sub LoadFile(ByVal libfilename As String)
+        Dim libfile As System.IO.StreamReader
+        Dim LibCat As Categorie
+        Dim s0 As String
+        Dim s1 As String
+        Dim s2 As String
+        Dim ci0, ci1, ci2 As Integer
+        Dim LibItem As LibFlashVideo
+        '
+        libfile = New System.IO.StreamReader(libfilename, System.Text.Encoding.UTF8)
+        '
+        Try
+            s1 = libfile.ReadLine
+            s0 = s1.Trim
+            ' An empty file makes s1 Nothing, and Trim then throws into the outer Catch.
+            If s0 <> "Description {" Then
+                libfile.Close()
+                Exit Sub
+            End If
+            '
+            s1 = libfile.ReadLine
+            s1 = s1.Trim
+            s2 = libfile.ReadLine
+            s2 = s2.Trim
+            ' Library files of other kinds are ignored.
+            If InStr(s2, "FlashVideos") <= 0 Then
+                libfile.Close()
+                Exit Sub
+            End If
+            Dim read_only As Boolean = True
+            Dim removable As Boolean = False
+            s2 = libfile.ReadLine
+            s2 = s2.Trim
+            ' A category is read-only unless this flags line contains Read_Write.
+            If InStr(s2, "Read_Write") <> 0 Then
+                read_only = False
+            End If
+            If InStr(s2, "Removable") <> 0 Then
+                removable = True
+            End If
+            Dim s3 As String = libfile.ReadLine
+            s3 = s3.Trim
+            ' A header without a thumbnail line is treated as NULL.
+            If s3 = "}" Then
+                s3 = "NULL"
+            End If
+            s3 = LMWebCreatorCommon.PathUtilities.FileToAbsolutePath(apppath, s3)
+
+            While Not libfile.EndOfStream
+                s0 = libfile.ReadLine
+                s0 = s0.Trim
+                If s0 = "FlashVideos {" Then
+                    Exit While
+                End If
+            End While
+            ' A file with no "FlashVideos {" line, or with nothing after it, gives no category.
+            If libfile.EndOfStream Then
+                libfile.Close()
+                Exit Sub
+            End If
+            LibCat = New Categorie
+            LibCat.name = s1
+            LibCat.read_only = read_only
+            LibCat.removable = removable
+            LibCat.Filename = libfilename
+            LibCat.Thumbnail = s3
+            '
+            LibCat.ListObjects = New Collection
+            ' Collection keys must be unique and are case-insensitive. A second category with the
+            ' same name throws, the outer Catch swallows it, and that file adds nothing.
+            Categories.Add(LibCat, s1)
+            While Not libfile.EndOfStream
+                LibItem = New LibFlashVideo
+                s2 = libfile.ReadLine
+                s2 = s2.Trim
+                ' A "}" in the middle of an item ends the list, and that partial item is dropped.
+                If s2 = "}" Then
+                    Exit While
+                End If
+                LibItem.Description = s2
+                ' NULL stands for an empty value, matching SaveLibFiles. A clip literally named
+                ' NULL therefore loads with an empty name.
+                If LibItem.Description = "NULL" Then
+                    LibItem.Description = ""
+                End If
+                '
+                s2 = libfile.ReadLine
+                s2 = s2.Trim
+                If s2 = "}" Then
+                    Exit While
+                End If
+                LibItem.Thumbnail = s2
+                If LibItem.Thumbnail = "NULL" Then
+                    LibItem.Thumbnail = ""
+                End If
+                LibItem.Thumbnail = LMWebCreatorCommon.PathUtilities.FileToAbsolutePath(apppath, LibItem.Thumbnail)
+                '
+                LibItem.Filename = LMWebCreatorCommon.PathUtilities.FileToAbsolutePath(apppath, libfile.ReadLine.Trim)
+                '
+                LibCat.ListObjects.Add(LibItem)
+                '
+                Try
+                    ' This reads the blank line that SaveLibFiles writes after each item, or the
+                    ' closing "}".
+                    s2 = libfile.ReadLine
+                    s2 = s2.Trim
+                    If s2 = "}" Then
+                        Exit While
+                    End If
+                    '
+                Catch ex As Exception
+                    Exit While
+                End Try
+            End While
+            '
+        Catch ex As Exception
+        End Try
+        '
+        libfile.Close()
+        '
+    End Sub 'LoadFile
+    '
+    Private Sub LoadLibFiles()
+        Dim s0 As String
+        Dim files As String()
+        '
+        Categories = New Collection
+        '
+        LoadFile(apppath & "Lib\default.lml")
+        '
+        Try
+            files = System.IO.Directory.GetFiles(apppath & "Lib\", "*.lml")
+            For Each s0 In files
+                ' Skipped so that default.lml is not loaded a second time.
+                If Not s0.ToLower.EndsWith("default.lml") Then
+                    LoadFile(s0)
+                End If
+            Next
+        Catch
+        End Try
+        ' This stores the upper bound, not the count. For example, 3 files give 2.
+        NbLML = UBound(files)
+    End Sub 'LoadLibFiles
+    '
+    Private Sub SaveLibFiles()
+        Dim Libfile As String
+        Dim filename As String
+        Dim ci0, ci1, ci11, ci2 As Integer
+        Dim f As LibFlashVideo
+        Dim s0 As String
+        Dim LibCat As Categorie
+        '
+        If Categories Is Nothing Then
+            Exit Sub
+        End If
+        '
+        For Each LibCat In Categories
+            ' Only Read_Write categories are rewritten. The flags line is always written as
+            ' Read_Write, so Removable is not written back.
+            If LibCat.read_only = False Then
+                filename = LibCat.Filename
+                Libfile = filename
+                '
+                Dim sr As New System.IO.StreamWriter(Libfile, False, System.Text.Encoding.UTF8)
+                sr.Write("Description {" & Chr(13) & Chr(10))
+                sr.Write(LibCat.name & Chr(13) & Chr(10))
+                sr.Write("FlashVideos" & Chr(13) & Chr(10))
+                sr.Write("Read_Write" & Chr(13) & Chr(10))
+                sr.Write(LibCat.Thumbnail & Chr(13) & Chr(10))
+                sr.Write("}" & Chr(13) & Chr(10) & Chr(13) & Chr(10))
+                '
+                sr.Write("FlashVideos {" & Chr(13) & Chr(10))
+                ci11 = LibCat.ListObjects.Count
+                For ci2 = 1 To ci11
+                    f = LibCat.ListObjects.Item(ci2)
+                    '
+                    If f.Description = "" Then
+                        sr.Write("NULL" & Chr(13) & Chr(10))
+                    Else
+                        sr.Write(f.Description & Chr(13) & Chr(10))
+                    End If
+                    '
+                    If f.Thumbnail = "" Then
+                        sr.Write("NULL" & Chr(13) & Chr(10))
+                    Else
+                        ' Paths are stored relative to apppath. LoadFile makes them absolute
+                        ' again.
+                        s0 = LMWebCreatorCommon.PathUtilities.FileToRelatifPath(apppath, f.Thumbnail)
+                        sr.Write(s0 & Chr(13) & Chr(10))
+                    End If
+                    '
+                    s0 = LMWebCreatorCommon.PathUtilities.FileToRelatifPath(apppath, f.Filename)
+                    sr.Write(s0 & Chr(13) & Chr(10))
+                    ' This blank separator is what LoadFile reads after each item.
+                    sr.Write(Chr(13) & Chr(10))
+                Next ci2
+                sr.Write("}" & Chr(13) & Chr(10))
+                sr.Close()
+            End If
+        Next
+
+    End Sub
+    '
+    Private Sub butCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butCancel.Click
+        SaveWindowState()
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.Close()
+    End Sub
+    '
+    Private Sub butOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butOK.Click
+        Dim item As System.Windows.Forms.ListViewItem
+        Dim fi As Integer
+        Dim libitem As LibFlashVideo
+        Dim dest As String
+        '
+        If ListView.SelectedIndices.Count <> 1 Then
+            MsgBox(m_ResMan.GetString("RES_MUST_SINGLE_SEL"), MsgBoxStyle.Exclamation, m_ResMan.GetString("RES_ERROR"))
+            Exit Sub
+        End If
+        '
+        SaveWindowState()
+        '
+        item = ListView.FocusedItem
+        If Not item Is Nothing Then
+            libitem = item.Tag
+            Dim aHlpr As LMWebCreatorKernelRes11.VBHelpers = New LMWebCreatorKernelRes11.VBHelpers
+            ' If the copy fails, the dialog stays open and FlashVideoSelect is cleared.
+            If Not aHlpr.CopyFileSrcToDest(Me.Parent, m_kernel, "Videos", libitem.Filename, dest) Then
+                FlashVideoSelect = Nothing
+                Exit Sub
+            Else
+                ' The result holds the copied destination path, not the library path. The
+                ' thumbnail is not carried over.
+                FlashVideoSelect = New LibFlashVideo
+                FlashVideoSelect.Filename = dest
+                FlashVideoSelect.Description = libitem.Description
+            End If
+        End If
+        '
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.Close()
+    End Sub
+    '
+    Private Sub FormSelectFlashVideo_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+        ' Stopping the timer first prevents a later tick from reloading the files after they are
+        ' saved.
+        Timer1.Stop()
+        SaveLibFiles()
+    End Sub
+    '
+    Private Sub ListBoxCategories_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBoxCategories.SelectedIndexChanged
+        BuildImageList()
+        UpdateListView()
+    End Sub
+    '
+    Private Sub ListView_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView.SelectedIndexChanged
+        If ListView.SelectedItems.Count = 0 Then
+            Exit Sub
+        End If
+    End Sub 'ListView_SelectedIndexChanged
+    '
+    Private Sub ListView_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView.DoubleClick
+        butOK_Click(Nothing, Nothing)
+    End Sub
+    '
+    Private Sub ListView_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles ListView.AfterLabelEdit
+        Dim LibItem As LibFlashVideo
+        '
+        If e.Label Is Nothing Then
+            Exit Sub
+        End If
+        '
+        LibItem = ListView.Items.Item(e.Item).Tag
+        ' This changes the name in memory only. It is written to disk on close or before a reload.
+        LibItem.Description = e.Label
+    End Sub
+    '
+    Private Sub ListView_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListView.KeyDown
+        Select Case e.KeyCode
+            Case Keys.A
+                If e.Control Then
+                    For Each obj As System.Windows.Forms.ListViewItem In ListView.Items
+                        obj.Selected = True
+                    Next
+                End If
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Escape and Enter are handled here, and returning True stops any further handling of those
+    ''' keys.
+    ''' </summary>
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As System.Windows.Forms.Keys) As Boolean
+        Select Case keyData
+            Case System.Windows.Forms.Keys.Escape
+                butCancel_Click(Nothing, Nothing)
+                Return True
+            Case System.Windows.Forms.Keys.Enter
+                butOK_Click(Nothing, Nothing)
+                Return True
+            Case Else
+                Return MyBase.ProcessDialogKey(keyData)
+        End Select
+    End Function
+    '
+    Private Sub FormSelectFlashVideo_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
+        ' The window state is saved on every resize, not only on close.
+        SaveWindowState()
+    End Sub
+    '
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        ' Timer1 is enabled in the designer and runs from construction. These guards skip ticks
+        ' that come before OnActivated has set apppath.
+        If m_kernel Is Nothing Then
+            Exit Sub
+        End If
+        If apppath = "" Then
+            Exit Sub
+        End If
+        Dim files As String()
+        files = System.IO.Directory.GetFiles(apppath & "Lib\", "*.lml")
+        ' Only a change in the number of .lml files triggers a reload. Replacing or editing a file
+        ' keeps the count and is not picked up.
+        If NbLML = UBound(files) Then
+            Exit Sub
+        End If
+        '
+        NbLML = UBound(files)
+        ' Pending renames are saved before RefreshDlg rebuilds Categories from disk. Otherwise
+        ' they would be lost.
+        SaveLibFiles()
+        RefreshDlg()
+    End Sub
+    '
+    Public Class LibFlashVideo
+        Public Description As String
+        Public Thumbnail As String
+        Public Filename As String
+
+    End Class
+    ''' <summary>
+    ''' ListObjects holds LibFlashVideo items with indexes starting at 1. Filename is the .lml file
+    ''' the category is saved to.
+    ''' </summary>
+    Public Class Categorie
+        Public name As String
+        Public read_only As Boolean
+        Public removable As Boolean
+        Public LibFilename As String
+        Public Filename As String
+        Public Thumbnail As String
+        Public ListObjects As New Collection
+    End Class
+End Class
