@@ -474,4 +474,13 @@ Public Class FormSelectAnim
 
     End Sub
 
+    Private Sub LoadWindowState()
+        m_loadingReg = True
+        WindowStateStore.Load(Me, m_kernel)
+        m_loadingReg = False
+    End Sub
+
+    Private Sub SaveWindowState()
+        If Not m_loadingReg Then WindowStateStore.Save(Me, m_kernel)
+    End Sub
 End Class

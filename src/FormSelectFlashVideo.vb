@@ -493,4 +493,13 @@ Public Class FormSelectFlashVideo
         Public Thumbnail As String
         Public ListObjects As New Collection
     End Class
+    Private Sub LoadWindowState()
+        m_loadingReg = True
+        WindowStateStore.Load(Me, m_kernel)
+        m_loadingReg = False
+    End Sub
+
+    Private Sub SaveWindowState()
+        If Not m_loadingReg Then WindowStateStore.Save(Me, m_kernel)
+    End Sub
 End Class
