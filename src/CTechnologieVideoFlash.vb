@@ -144,8 +144,8 @@ Public Class CTechnologieVideoFlash
                     End If
                 End If
                 finv = m_kernel.FileToRelatifPathWeb(finv)
-                ' The relative path must have at least two characters, or Substring throws.
-                Param = fin + "?file=" + finv.Substring(2)
+                ' A file in the web folder loses its leading "./"; a web address stands as it is.
+                Param = fin + "?file=" + If(finv.StartsWith("./"), finv.Substring(2), finv)
             Else
                 Param = fin + "?file=''"
             End If

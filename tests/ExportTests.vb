@@ -69,6 +69,8 @@ Public Class ExportTests
         Dim html As String = s.Export()
         Assert.Contains("<video id='v1Inner' width='300' height='250' autoplay>", html)
         Assert.Contains("<source src='http://example.org/clip.mp4' type='video/mp4'>", html)
+        s.Video.CreateTechnologieObject(OBJFlv.TechnoFlashVideo)
+        Assert.Contains("data='./lmplayer.swf?file=http://example.org/clip.mp4&autostart=true&controlbar=false'", s.Export())
         Assert.False(Directory.Exists(Path.Combine(s.Folder, "web")))
     End Sub
 
