@@ -91,12 +91,12 @@ Public Class FormSelectAnim
             obj = CatIndex.ListObjects.Item(i)
             Dim img As Bitmap
             If obj.Thumbnail = "" Then
-                img = Bitmap.FromFile(apppath & "Lib\Materials\Anims\notfound.bmp")
+                img = Bitmap.FromFile((apppath & "Lib\Materials\Anims\notfound.bmp").Replace("\", IO.Path.DirectorySeparatorChar))
             Else
 				Try
 					img = Bitmap.FromFile(obj.Thumbnail)
 				Catch ex As Exception
-					img = Bitmap.FromFile(apppath & "Lib\Materials\Anims\notfound.bmp")
+					img = Bitmap.FromFile((apppath & "Lib\Materials\Anims\notfound.bmp").Replace("\", IO.Path.DirectorySeparatorChar))
 				End Try
             End If
             ' Copying through GetThumbnailImage at full size gives an image independent of the

@@ -75,12 +75,12 @@ Public Class FormSelectFlashVideo
         For fi = 1 To ff.ListObjects.Count
             f = ff.ListObjects.Item(fi)
             If f.Thumbnail = "" Then
-                bitmap = System.Drawing.Image.FromFile(apppath & "Lib\Materials\FlashVideos\notfound.bmp")
+                bitmap = System.Drawing.Image.FromFile((apppath & "Lib\Materials\FlashVideos\notfound.bmp").Replace("\", IO.Path.DirectorySeparatorChar))
             Else
                 Try
                     bitmap = System.Drawing.Image.FromFile(f.Thumbnail)
                 Catch ex As Exception
-                    bitmap = System.Drawing.Image.FromFile(apppath & "Lib\Materials\FlashVideos\notfound.bmp")
+                    bitmap = System.Drawing.Image.FromFile((apppath & "Lib\Materials\FlashVideos\notfound.bmp").Replace("\", IO.Path.DirectorySeparatorChar))
                 End Try
             End If
             '

@@ -23,6 +23,11 @@ Public Class LibraryTests
         Return name
     End Function
 
+    ''' <summary>Leaves the clip in the library with no thumbnail (NULL).</summary>
+    Private Sub DropThumbnail(ByVal library As String, ByVal clip As String)
+        System.IO.File.WriteAllText(library, System.IO.File.ReadAllText(library).Replace(Path.Combine(s.Folder, clip & ".bmp"), "NULL"))
+    End Sub
+
     Private Sub SelectItem(ByVal f As Form, ByVal category As String, ByVal index As Integer)
         Find(f, "ListBoxCategories").SelectedItem = category
         Dim item As ListViewItem = Find(f, "ListView").Items(index)
@@ -38,7 +43,7 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub FlashLibraryCopiesThePickedClipIntoTheSite()
-        MakeLibrary("flash", "FlashVideos", "Read_Write", "Clips " & id, "a.flv", "b.flv")
+        DropThumbnail(MakeLibrary("flash", "FlashVideos", "Read_Write", "Clips " & id, "a.flv", "b.flv"), "a.flv")
         Dim host As New TabHost(s)
         Dim listed As New List(Of String)
         WhenActive(Sub(f)
@@ -93,7 +98,7 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub AnimationLibraryPicksThePlayerByExtension()
-        MakeLibrary("anim", "Anims", "Read_Write", "Anims " & id, "a.mov")
+        DropThumbnail(MakeLibrary("anim", "Anims", "Read_Write", "Anims " & id, "a.mov"), "a.mov")
         s.Video.m_technologieflag = OBJFlv.TechoWindowsMediaPlayer
         Dim host As New TabHost(s)
         WhenActive(Sub(f)
