@@ -1,6 +1,28 @@
 Imports BrisaRo
 
 Public Class ConvertTests
+    Implements IDisposable
+    Private ReadOnly s As New Site()
+    Private ReadOnly key As Microsoft.Win32.RegistryKey
+    Private ReadOnly found As Object
+    Private Const Choice As String = "NePasAfficherInfoMsgConvertFLV"
+
+    ''' <summary>The notice's choice as the tests found it, put back when they are done.</summary>
+    Public Sub New()
+        Dim keyBase As String = ""
+        s.Kernel.GetRegKeyBase(keyBase)
+        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(keyBase & "Environnement", True)
+        found = key.GetValue(Choice)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If found Is Nothing Then
+            key.DeleteValue(Choice, False)
+        Else
+            key.SetValue(Choice, found)
+        End If
+        key.Close()
+    End Sub
 
     Private Function MakeClip(ByVal s As Site) As String
         Dim clip As String = Path.Combine(s.Folder, "in", "clip.avi")
@@ -13,7 +35,6 @@ Public Class ConvertTests
 
     <Fact>
     Public Sub ConvertWritesTheFlvIntoVideosAndTheElementUsesIt()
-        Dim s As New Site()
         Dim notice As New FormDYKMustConvert(s.Kernel)
         notice.DontShow = True
         s.Video.ConvertToVideoFlash("")
@@ -25,7 +46,6 @@ Public Class ConvertTests
 
     <Fact>
     Public Sub CancelOnTheNoticeStopsAndItsChoiceIsKept()
-        Dim s As New Site()
         Dim clip As String = MakeClip(s)
         Dim notice As New FormDYKMustConvert(s.Kernel)
         notice.DontShow = False
