@@ -24,7 +24,7 @@ Public Class ConvertTests
         key.Close()
     End Sub
 
-    Private Function MakeClip(ByVal s As Site) As String
+    Private Function MakeClip() As String
         Dim clip As String = Path.Combine(s.Folder, "in", "clip.avi")
         Directory.CreateDirectory(Path.GetDirectoryName(clip))
         Using ffmpeg As Process = Process.Start("ffmpeg", "-loglevel error -f lavfi -i testsrc=duration=1:size=64x48:rate=5 -y " & clip)
@@ -39,14 +39,14 @@ Public Class ConvertTests
         notice.DontShow = True
         s.Video.ConvertToVideoFlash("")
         Assert.Equal("", s.Video.m_filename)
-        s.Video.ConvertToVideoFlash(MakeClip(s))
+        s.Video.ConvertToVideoFlash(MakeClip())
         Assert.Equal(s.Kernel.ScnPath & "Videos\clip.flv", s.Video.m_filename)
         Assert.True(New FileInfo(Path.Combine(s.Folder, "Videos", "clip.flv")).Length > 0)
     End Sub
 
     <Fact>
     Public Sub CancelOnTheNoticeStopsAndItsChoiceIsKept()
-        Dim clip As String = MakeClip(s)
+        Dim clip As String = MakeClip()
         Dim notice As New FormDYKMustConvert(s.Kernel)
         notice.DontShow = False
         Dim owner As New Form()
