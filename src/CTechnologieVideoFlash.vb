@@ -18,7 +18,7 @@ Public Class CTechnologieVideoFlash
     End Sub
     ''' <summary>
     ''' The copy of lmplayer.swf that PlayerLoadFile places next to the previewed video. RemoveFile
-    ''' deletes it when the preview is destroyed.
+    ''' deletes it when the next video is loaded or the preview is destroyed.
     ''' </summary>
     Private fi_ToRemove As IO.FileInfo = Nothing
     Private Sub RemoveFile()
@@ -35,8 +35,9 @@ Public Class CTechnologieVideoFlash
     Private playerFlashVideo As AxShockwaveFlash
     Public Overrides Sub PlayerCreate(ByVal p As Panel)
         MyBase.PlayerCreate(p)
-        ' This method has no early return. Every call empties the panel and builds a new player
-        ' control.
+        ' This method has no early return. Every call disposes the previous player control, empties
+        ' the panel and builds a new one.
+        If playerFlashVideo IsNot Nothing Then playerFlashVideo.Dispose()
         m_panPreview.Controls.Clear()
         Try
             playerFlashVideo = New AxShockwaveFlash
@@ -62,8 +63,10 @@ Public Class CTechnologieVideoFlash
         MyBase.PlayerDestroy()
     End Sub
     Public Overrides Sub PlayerLoadFile(ByVal filename As String)
-        ' Each load starts from a fresh player control.
+        ' Each load starts from a fresh player control, and the player copied for an earlier load
+        ' is removed.
         PlayerCreate(m_panPreview)
+        RemoveFile()
         ' With an empty or missing file name, the preview keeps the bare lmplayer.swf that
         ' PlayerCreate loaded.
         Try
@@ -76,18 +79,18 @@ Public Class CTechnologieVideoFlash
         Dim fos As String = fi.Directory.FullName + "\lmplayer.swf"
         Dim fod As String = fi2.Directory.FullName + "\lmplayer.swf"
         ' The player is copied beside the video so that file= can be just the file name. A copy
-        ' that throws, for example because the target already exists, is ignored.
+        ' that throws, for example because the target already exists, is ignored, and only a copy
+        ' made here is marked for deletion.
         Try
             IO.File.Copy(fos, fod)
+            fi_ToRemove = New IO.FileInfo(fod)
         Catch ex As Exception
         End Try
         Try
-            ' For example, C:\clips\a.flv loads C:\clips\lmplayer.swf?file=a.flv&autostart=true.
-            playerFlashVideo.LoadMovie(0, fod + "?file=" + fi2.Name + "&autostart=true")
+            ' For example, C:\clips\a b.flv loads C:\clips\lmplayer.swf?file=a%20b.flv&autostart=true.
+            playerFlashVideo.LoadMovie(0, fod + "?file=" + Uri.EscapeDataString(fi2.Name) + "&autostart=true")
         Catch ex As Exception
         End Try
-        ' The target is marked for deletion even if the copy threw.
-        fi_ToRemove = New IO.FileInfo(fod)
     End Sub
     Public Sub WriteParam(ByVal fio As KernFileIO.KernFileIO)
         If m_video.m_contextmenu = True Then

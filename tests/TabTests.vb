@@ -30,6 +30,17 @@ Public Class TabTests
     End Sub
 
     <Fact>
+    Public Sub FlashPreviewLeavesAPlayerFileThatItDidNotCopy()
+        Dim s As New Site()
+        s.Video.m_filename = s.MakeFile("in\clip.flv")
+        Dim player As String = s.Machine(s.MakeFile("in\lmplayer.swf"))
+        Dim host As New TabHost(s)
+        host.Tab.Finish()
+        Assert.True(File.Exists(player))
+        host.Window.Close()
+    End Sub
+
+    <Fact>
     Public Sub TabOnMobileHidesThePlayersAndTheLibrary()
         Dim s As New Site(True)
         Dim host As New TabHost(s)
