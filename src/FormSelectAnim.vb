@@ -156,10 +156,11 @@ Public Class FormSelectAnim
     ''' match are ignored.
     ''' </summary>
     Private Sub LoadFile(ByVal libfilename As String)
-        Dim FrameWork As New StreamReader(libfilename, System.Text.Encoding.UTF8)
-
+        Dim FrameWork As StreamReader = Nothing
+        Dim cat As Categorie = Nothing
 
         Try
+            FrameWork = New StreamReader(libfilename, System.Text.Encoding.UTF8)
             Dim buf As String
             buf = FrameWork.ReadLine
             buf = buf.Trim
@@ -217,7 +218,7 @@ Public Class FormSelectAnim
                 Exit Sub
             End If
 
-            Dim cat As New Categorie
+            cat = New Categorie
             cat.name = slab
             cat.read_only = ro
             cat.removable = re
@@ -269,10 +270,13 @@ Public Class FormSelectAnim
 				End Try
 			End While
 		Catch ex As Exception
+            ' A file that can't be opened adds nothing, and one that breaks off mid-way is not
+            ' saved back, so the items after the error stay in it.
+            If cat IsNot Nothing Then cat.read_only = True
 		End Try
 
 
-        FrameWork.Close()
+        If FrameWork IsNot Nothing Then FrameWork.Close()
     End Sub
 
     Private Sub LoadLibFiles()
@@ -293,8 +297,9 @@ Public Class FormSelectAnim
 		Catch ex As Exception
 
 		End Try
-        ' Holds the file count minus one, e.g. 3 files give 2; the timer compares against it.
-        NbLML = UBound(AllLML)
+        ' Holds the file count minus one, e.g. 3 files give 2, and -1 without a Lib folder; the
+        ' timer compares against it.
+        NbLML = If(AllLML Is Nothing, -1, UBound(AllLML))
     End Sub
 
     ''' <summary>
@@ -314,7 +319,7 @@ Public Class FormSelectAnim
                 framework.Write("Description {" & vbCrLf)
                 framework.Write(cat.name & vbCrLf)
                 framework.Write("Anims" & vbCrLf)
-                framework.Write("Read_Write" & vbCrLf)
+                framework.Write("Read_Write" & If(cat.removable, " Removable", "") & vbCrLf)
                 framework.Write(cat.Thumbnail & vbCrLf)
                 framework.Write("}" & vbCrLf)
                 framework.Write(vbCrLf)
@@ -370,7 +375,7 @@ Public Class FormSelectAnim
         End If
         SaveWindowState()
         Dim lvitem As ListViewItem
-        lvitem = ListView.FocusedItem
+        lvitem = ListView.SelectedItems(0)
         If Not lvitem Is Nothing Then
             Dim obj As LibAnim
             obj = lvitem.Tag
@@ -463,7 +468,11 @@ Public Class FormSelectAnim
 
         If apppath = "" Then Exit Sub
         Dim AllLML() As String
-        AllLML = Directory.GetFiles(apppath & "Lib\", "*.lml")
+        Try
+            AllLML = Directory.GetFiles(apppath & "Lib\", "*.lml")
+        Catch ex As Exception
+            Exit Sub
+        End Try
 
         ' Only a change in the number of .lml files triggers a reload. Edits are saved first,
         ' because RefreshDlg rebuilds Categories from disk.

@@ -149,9 +149,9 @@ Public Class FormSelectFlashVideo
         Dim ci0, ci1, ci2 As Integer
         Dim LibItem As LibFlashVideo
         '
-        libfile = New System.IO.StreamReader(libfilename, System.Text.Encoding.UTF8)
         '
         Try
+            libfile = New System.IO.StreamReader(libfilename, System.Text.Encoding.UTF8)
             s1 = libfile.ReadLine
             s0 = s1.Trim
             ' An empty file makes s1 Nothing, and Trim then throws into the outer Catch.
@@ -256,9 +256,12 @@ Public Class FormSelectFlashVideo
             End While
             '
         Catch ex As Exception
+            ' A file that can't be opened adds nothing, and one that breaks off mid-way is not
+            ' saved back, so the items after the error stay in it.
+            If LibCat IsNot Nothing Then LibCat.read_only = True
         End Try
         '
-        libfile.Close()
+        If libfile IsNot Nothing Then libfile.Close()
         '
     End Sub 'LoadFile
     '
@@ -280,8 +283,9 @@ Public Class FormSelectFlashVideo
             Next
         Catch
         End Try
-        ' This stores the upper bound, not the count. For example, 3 files give 2.
-        NbLML = UBound(files)
+        ' This stores the upper bound, not the count. For example, 3 files give 2, and no Lib
+        ' folder gives -1.
+        NbLML = If(files Is Nothing, -1, UBound(files))
     End Sub 'LoadLibFiles
     '
     Private Sub SaveLibFiles()
@@ -297,8 +301,7 @@ Public Class FormSelectFlashVideo
         End If
         '
         For Each LibCat In Categories
-            ' Only Read_Write categories are rewritten. The flags line is always written as
-            ' Read_Write, so Removable is not written back.
+            ' Only Read_Write categories are rewritten, and Removable is written back with them.
             If LibCat.read_only = False Then
                 filename = LibCat.Filename
                 Libfile = filename
@@ -307,7 +310,7 @@ Public Class FormSelectFlashVideo
                 sr.Write("Description {" & Chr(13) & Chr(10))
                 sr.Write(LibCat.name & Chr(13) & Chr(10))
                 sr.Write("FlashVideos" & Chr(13) & Chr(10))
-                sr.Write("Read_Write" & Chr(13) & Chr(10))
+                sr.Write("Read_Write" & If(LibCat.removable, " Removable", "") & Chr(13) & Chr(10))
                 sr.Write(LibCat.Thumbnail & Chr(13) & Chr(10))
                 sr.Write("}" & Chr(13) & Chr(10) & Chr(13) & Chr(10))
                 '
@@ -362,7 +365,7 @@ Public Class FormSelectFlashVideo
         '
         SaveWindowState()
         '
-        item = ListView.FocusedItem
+        item = ListView.SelectedItems(0)
         If Not item Is Nothing Then
             libitem = item.Tag
             Dim aHlpr As LMWebCreatorKernelRes11.VBHelpers = New LMWebCreatorKernelRes11.VBHelpers
@@ -460,7 +463,11 @@ Public Class FormSelectFlashVideo
             Exit Sub
         End If
         Dim files As String()
-        files = System.IO.Directory.GetFiles(apppath & "Lib\", "*.lml")
+        Try
+            files = System.IO.Directory.GetFiles(apppath & "Lib\", "*.lml")
+        Catch ex As Exception
+            Exit Sub
+        End Try
         ' Only a change in the number of .lml files triggers a reload. Replacing or editing a file
         ' keeps the count and is not picked up.
         If NbLML = UBound(files) Then

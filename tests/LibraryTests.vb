@@ -28,6 +28,14 @@ Public Class LibraryTests
         System.IO.File.WriteAllText(library, System.IO.File.ReadAllText(library).Replace(Path.Combine(s.Folder, clip & ".bmp"), "NULL"))
     End Sub
 
+    ''' <summary>Cuts the library off after the clip's description line; returns what is left.</summary>
+    Private Function CutAfter(ByVal library As String, ByVal clip As String) As String
+        Dim text As String = System.IO.File.ReadAllText(library)
+        text = text.Substring(0, text.IndexOf("Clip " & clip) + clip.Length + 7)
+        System.IO.File.WriteAllText(library, text)
+        Return text
+    End Function
+
     Private Sub SelectItem(ByVal f As Form, ByVal category As String, ByVal index As Integer)
         Find(f, "ListBoxCategories").SelectedItem = category
         Dim item As ListViewItem = Find(f, "ListView").Items(index)
@@ -52,6 +60,7 @@ Public Class LibraryTests
                            listed.Add(item.Text)
                        Next
                        SelectItem(f, "Clips " & id, 1)
+                       Find(f, "ListView").Items(0).Focused = True
                        Find(f, "butOK").PerformClick()
                    End Sub, host.Window)
         host.Click("btnSelFromLib")
@@ -64,7 +73,9 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub FlashLibraryRefusesNoSelectionSavesRenamesFollowsNewFilesAndKeepsItsSize()
-        Dim writable As String = MakeLibrary("rw", "FlashVideos", "Read_Write", "Mine " & id, "a.flv")
+        Dim writable As String = MakeLibrary("rw", "FlashVideos", "Read_Write Removable", "Mine " & id, "a.flv")
+        Dim cut As String = MakeLibrary("cut", "FlashVideos", "Read_Write", "Cut " & id, "d.flv", "e.flv")
+        Dim cutText As String = CutAfter(cut, "e.flv")
         Dim theirs As String = MakeLibrary("ro", "FlashVideos", "Read_Only", "Theirs " & id, "c.flv")
         Dim theirsText As String = System.IO.File.ReadAllText(theirs)
         Dim owner As New Form()
@@ -91,6 +102,8 @@ Public Class LibraryTests
         Assert.True(stillOpen)
         Assert.True(listedNew)
         Assert.Contains("Renamed Mine " & id, System.IO.File.ReadAllText(writable))
+        Assert.Contains("Read_Write Removable", System.IO.File.ReadAllText(writable))
+        Assert.Equal(cutText, System.IO.File.ReadAllText(cut))
         Assert.Equal(theirsText, System.IO.File.ReadAllText(theirs))
         Assert.Equal(New Size(480, 330), New FormSelectFlashVideo(s.Kernel).Size)
         owner.Close()
@@ -98,16 +111,29 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub AnimationLibraryPicksThePlayerByExtension()
-        DropThumbnail(MakeLibrary("anim", "Anims", "Read_Write", "Anims " & id, "a.mov"), "a.mov")
+        Dim anims As String = MakeLibrary("anim", "Anims", "Read_Write Removable", "Anims " & id, "a.mov", "b.wmv")
+        DropThumbnail(anims, "a.mov")
+        Dim cut As String = MakeLibrary("cut", "Anims", "Read_Write", "Cut " & id, "c.mov", "d.mov")
+        Dim cutText As String = CutAfter(cut, "d.mov")
+        ' The libraries beside it are listed without default.lml too.
+        Dim defaultLml As String = Path.Combine(libFolder, "default.lml")
+        System.IO.File.Move(defaultLml, defaultLml & id)
         s.Video.m_technologieflag = OBJFlv.TechoWindowsMediaPlayer
         Dim host As New TabHost(s)
         WhenActive(Sub(f)
                        SelectItem(f, "Anims " & id, 0)
+                       Find(f, "ListView").Items(1).Focused = True
                        Find(f, "butOK").PerformClick()
                    End Sub, host.Window)
-        host.Click("btnSelFromLib")
+        Try
+            host.Click("btnSelFromLib")
+        Finally
+            System.IO.File.Move(defaultLml & id, defaultLml)
+        End Try
         Assert.Equal(s.Kernel.ScnPath & "Videos\a.mov", s.Video.m_filename)
         Assert.Equal(OBJFlv.TechoQuicktime, s.Video.m_technologieflag)
+        Assert.Contains("Read_Write Removable", System.IO.File.ReadAllText(anims))
+        Assert.Equal(cutText, System.IO.File.ReadAllText(cut))
         host.Window.Close()
     End Sub
 End Class
