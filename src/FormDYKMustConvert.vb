@@ -33,6 +33,7 @@ Public Class FormDYKMustConvert
             Dim regKey As Microsoft.Win32.RegistryKey = _
                 Microsoft.Win32.Registry.CurrentUser.OpenSubKey(keyBase, False)
             value = CInt(regKey.GetValue("NePasAfficherInfoMsgConvertFLV"))
+            regKey.Close()
             m_kernel.GetAppliactionLanguage(langage)
             If value = 0 Then
                 Return False
@@ -55,6 +56,7 @@ Public Class FormDYKMustConvert
             Else
                 regKey.SetValue("NePasAfficherInfoMsgConvertFLV", 0)
             End If
+            regKey.Close()
         End Set
     End Property
 

@@ -3,25 +3,31 @@ Imports BrisaRo
 Public Class ConvertTests
     Implements IDisposable
     Private ReadOnly s As New Site()
-    Private ReadOnly key As Microsoft.Win32.RegistryKey
+    Private ReadOnly keyName As String
     Private ReadOnly found As Object
     Private Const Choice As String = "NePasAfficherInfoMsgConvertFLV"
 
-    ''' <summary>The notice's choice as the tests found it, put back when they are done.</summary>
+    ''' <summary>
+    ''' The notice's choice as the tests found it, put back when they are done. The key is opened
+    ''' each time: under Mono, the notice closing its own key spoils any other open key to it.
+    ''' </summary>
     Public Sub New()
         Dim keyBase As String = ""
         s.Kernel.GetRegKeyBase(keyBase)
-        key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(keyBase & "Environnement", True)
-        found = key.GetValue(Choice)
+        keyName = keyBase & "Environnement"
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(keyName)
+            found = key.GetValue(Choice)
+        End Using
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If found Is Nothing Then
-            key.DeleteValue(Choice, False)
-        Else
-            key.SetValue(Choice, found)
-        End If
-        key.Close()
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(keyName, True)
+            If found Is Nothing Then
+                key.DeleteValue(Choice, False)
+            Else
+                key.SetValue(Choice, found)
+            End If
+        End Using
     End Sub
 
     Private Function MakeClip() As String
