@@ -94,6 +94,7 @@ Namespace LMHypKernelWrp11
         Public margin_top As Integer
         Public margin_bottom As Integer
         Public margin_left As Integer
+        Public margin_right As Integer
         Public IsFullWidth As Boolean
         Public objectname As String
         Public dllname As String
