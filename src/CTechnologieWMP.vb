@@ -40,6 +40,7 @@ Public Class CTechnologieWMP
             Catch ex As Exception
             End Try
             m_panPreview.Controls.Remove(Me.playerWMP)
+            Me.playerWMP.Dispose()
             playerWMP = Nothing
         End If
         MyBase.PlayerDestroy()

@@ -368,6 +368,7 @@ Public Class OBJFlv
                 System.Windows.Forms.Application.DoEvents()
                 prs.WaitForExit(100)
             Loop
+            prs.Dispose()
 
         End If
         ' The file name changes only if the .flv exists afterwards. A missing converter leaves it

@@ -58,21 +58,24 @@ Public Class TabVideo
     '+===========================================================================
     Private Sub btnSelFromLib_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelFromLib.Click
         If RadioFlashVideo.Checked Then
-            Dim frmSelFlashVideo As New FormSelectFlashVideo(m_kernel)
-            ' The first open form owns the dialog. A cancel or an empty selection leaves no undo
-            ' entry.
-            If frmSelFlashVideo.ShowDialog(System.Windows.Forms.Application.OpenForms.Item(0)) <> DialogResult.OK Then Exit Sub
-            If frmSelFlashVideo.FlashVideoSelect Is Nothing Then Exit Sub
-            ' The undo entry is pushed before m_filename changes, so undo restores the previous
-            ' file.
-            m_kernel.PushUndoModifyObject(m_objwrp, False)
-            m_video.m_filename = frmSelFlashVideo.FlashVideoSelect.Filename
+            Using frmSelFlashVideo As New FormSelectFlashVideo(m_kernel)
+                ' The first open form owns the dialog. A cancel or an empty selection leaves no undo
+                ' entry.
+                If frmSelFlashVideo.ShowDialog(System.Windows.Forms.Application.OpenForms.Item(0)) <> DialogResult.OK Then Exit Sub
+                If frmSelFlashVideo.FlashVideoSelect Is Nothing Then Exit Sub
+                ' The undo entry is pushed before m_filename changes, so undo restores the previous
+                ' file.
+                m_kernel.PushUndoModifyObject(m_objwrp, False)
+                m_video.m_filename = frmSelFlashVideo.FlashVideoSelect.Filename
+            End Using
             ChangeFilenameInForm()
         Else
-            Dim frmSelAnim As New FormSelectAnim(m_kernel)
-            If frmSelAnim.ShowDialog(System.Windows.Forms.Application.OpenForms.Item(0)) <> DialogResult.OK Then Exit Sub
-            If frmSelAnim.AnimSelect Is Nothing Then Exit Sub
-            Dim s_QTown As String = frmSelAnim.AnimSelect.Filename
+            Dim s_QTown As String
+            Using frmSelAnim As New FormSelectAnim(m_kernel)
+                If frmSelAnim.ShowDialog(System.Windows.Forms.Application.OpenForms.Item(0)) <> DialogResult.OK Then Exit Sub
+                If frmSelAnim.AnimSelect Is Nothing Then Exit Sub
+                s_QTown = frmSelAnim.AnimSelect.Filename
+            End Using
             m_kernel.PushUndoModifyObject(m_objwrp, False)
             m_video.m_filename = s_QTown
             ' InStrRev gives 0 when there is no dot, and then Mid$ takes the whole name. For
@@ -265,12 +268,14 @@ Public Class TabVideo
     End Sub
 
     Private Sub butUrl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butUrl.Click
-        Dim frmUperUrl As New LMWebCreatorKernelRes11.FormURL(m_kernel)
-        ' The dialog is prefilled only when the current name has no backslash.
-        If txtFilename.Text.IndexOf("\") = -1 Then frmUperUrl.txtURL.Text = txtFilename.Text
-        frmUperUrl.ShowDialog(Application.OpenForms.Item(0))
-        If Not frmUperUrl.DialogResult = Windows.Forms.DialogResult.OK Then Exit Sub
-        Dim s_url As String = frmUperUrl.txtURL.Text
+        Dim s_url As String
+        Using frmUperUrl As New LMWebCreatorKernelRes11.FormURL(m_kernel)
+            ' The dialog is prefilled only when the current name has no backslash.
+            If txtFilename.Text.IndexOf("\") = -1 Then frmUperUrl.txtURL.Text = txtFilename.Text
+            frmUperUrl.ShowDialog(Application.OpenForms.Item(0))
+            If Not frmUperUrl.DialogResult = Windows.Forms.DialogResult.OK Then Exit Sub
+            s_url = frmUperUrl.txtURL.Text
+        End Using
         If s_url = "" Then Exit Sub
         ' An unchanged address creates no undo entry.
         If s_url = txtFilename.Text Then Exit Sub
