@@ -149,7 +149,6 @@ Public Class FormSelectFlashVideo
         Dim ci0, ci1, ci2 As Integer
         Dim LibItem As LibFlashVideo
         '
-        '
         Try
             libfile = New System.IO.StreamReader(libfilename, System.Text.Encoding.UTF8)
             s1 = libfile.ReadLine
