@@ -28,9 +28,9 @@ Public Class OBJFlv
     ''' pages that were already saved.
     ''' </summary>
     Public Const TechnoFlashVideo As Integer = 0
-    Public Const TechoWindowsMediaPlayer As Integer = 1
-    Public Const TechoQuicktime As Integer = 2
-    Public Const TechoHTML5Video As Integer = 3
+    Public Const TechnoWindowsMediaPlayer As Integer = 1
+    Public Const TechnoQuicktime As Integer = 2
+    Public Const TechnoHTML5Video As Integer = 3
     Public m_technologieflag As Integer = TechnoFlashVideo
     Public m_technologieObject As CTechnologie = Nothing
     Public m_lasttechnologieObject As CTechnologie = Nothing
@@ -53,7 +53,7 @@ Public Class OBJFlv
         SupportsApparition = True
         SupportsFrame = True
         If CoreCtx.IsMobile = True Then
-            m_technologieflag = TechoHTML5Video
+            m_technologieflag = TechnoHTML5Video
             m_objectwrp.floating = 1
             m_objectwrp.margin_top = 3
             m_objectwrp.margin_bottom = 3
@@ -306,11 +306,11 @@ Public Class OBJFlv
         Select Case techno
             Case TechnoFlashVideo
                 m_technologieObject = New CTechnologieVideoFlash(m_kernel, Me, m_ResMan)
-            Case TechoWindowsMediaPlayer
+            Case TechnoWindowsMediaPlayer
                 m_technologieObject = New CTechnologieWMP(m_kernel, Me, m_ResMan)
-            Case TechoQuicktime
+            Case TechnoQuicktime
                 m_technologieObject = New CTechnologieQT(m_kernel, Me, m_ResMan)
-            Case TechoHTML5Video
+            Case TechnoHTML5Video
                 m_technologieObject = New CTechnologieHTML5Video(m_kernel, Me, m_ResMan)
         End Select
 

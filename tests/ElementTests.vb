@@ -21,7 +21,7 @@ Public Class ElementTests
     <Fact>
     Public Sub NewElementOnMobileIsFullWidthHtml5WithoutAutostart()
         Dim s As New Site(True)
-        Assert.Equal(OBJFlv.TechoHTML5Video, s.Video.m_technologieflag)
+        Assert.Equal(OBJFlv.TechnoHTML5Video, s.Video.m_technologieflag)
         Assert.False(s.Video.m_autostart)
         Assert.True(s.Obj.IsFullWidth)
         Assert.Equal(1, s.Obj.floating)
@@ -38,7 +38,7 @@ Public Class ElementTests
             .m_autostart = False
             .m_controlbar = False
             .m_quality = 1
-            .m_technologieflag = OBJFlv.TechoQuicktime
+            .m_technologieflag = OBJFlv.TechnoQuicktime
             .m_loop = True
             .m_overwritebggcolor = True
             .m_bgcolor = Color.FromArgb(10, 20, 30)
@@ -56,7 +56,7 @@ Public Class ElementTests
         Assert.False(back.m_autostart)
         Assert.False(back.m_controlbar)
         Assert.Equal(1, back.m_quality)
-        Assert.Equal(OBJFlv.TechoQuicktime, back.m_technologieflag)
+        Assert.Equal(OBJFlv.TechnoQuicktime, back.m_technologieflag)
         Assert.True(back.m_loop)
         Assert.True(back.m_overwritebggcolor)
         Assert.Equal(Color.FromArgb(10, 20, 30).ToArgb(), back.m_bgcolor.ToArgb())
@@ -157,7 +157,7 @@ Public Class ElementTests
             .m_overwritebggcolor = True
             .m_bgcolor = Color.Blue
             .m_controlbar = False
-            .m_technologieflag = OBJFlv.TechoWindowsMediaPlayer
+            .m_technologieflag = OBJFlv.TechnoWindowsMediaPlayer
             .CreateTechnologieObject(.m_technologieflag)
         End With
         Dim copy As New OBJFlv()

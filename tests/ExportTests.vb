@@ -23,7 +23,7 @@ Public Class ExportTests
     <Fact>
     Public Sub WindowsMediaExportWritesTheObjectsAndCopiesTheVideo()
         Dim s As Site = Nothing
-        Dim html As String = ExportedClip(OBJFlv.TechoWindowsMediaPlayer, "clip.wmv", s)
+        Dim html As String = ExportedClip(OBJFlv.TechnoWindowsMediaPlayer, "clip.wmv", s)
         Assert.Contains("<object ID='v1Inner' type='application/x-ms-wmp'", html)
         Assert.Contains("<param name='src' value='./videos/clip.wmv'>", html)
         Assert.Contains("classid='CLSID:6BF52A52-394A-11D3-B153-00C04F79FAA6'", html)
@@ -34,7 +34,7 @@ Public Class ExportTests
     <Fact>
     Public Sub QuickTimeExportWritesBothObjectsWithTheSettings()
         Dim s As Site = Nothing
-        Dim html As String = ExportedClip(OBJFlv.TechoQuicktime, "clip.mov", s)
+        Dim html As String = ExportedClip(OBJFlv.TechnoQuicktime, "clip.mov", s)
         Assert.Contains("<object ID='v1Inner' type='video/quicktime' data='./videos/clip.mov'", html)
         Assert.Contains("<object ID='v1Inner' classid='clsid:02BF25D5-8C17-4B23-BC80-D3488ABDDC6B' codebase='http://www.apple.com/qtactivex/qtplugin.cab'", html)
         For Each param As String In New String() {"src' value='./videos/clip.mov", "autoplay' value='true", "controller' value='true", "loop' value='false"}
@@ -50,7 +50,7 @@ Public Class ExportTests
         Dim s As New Site()
         s.MakeFile("in\clip.webm")
         s.Video.m_filename = s.MakeFile("in\clip.mp4")
-        s.Video.m_technologieflag = OBJFlv.TechoHTML5Video
+        s.Video.m_technologieflag = OBJFlv.TechnoHTML5Video
         s.Video.m_loop = True
         Dim html As String = s.Export()
         Assert.Contains("<video id='v1Inner' width='300' height='250' controls autoplay loop>", html)
@@ -64,7 +64,7 @@ Public Class ExportTests
     Public Sub WebAddressIsExportedAsItStandsAndNotCopied()
         Dim s As New Site()
         s.Video.m_filename = "http://example.org/clip.mp4"
-        s.Video.m_technologieflag = OBJFlv.TechoHTML5Video
+        s.Video.m_technologieflag = OBJFlv.TechnoHTML5Video
         s.Video.m_controlbar = False
         Dim html As String = s.Export()
         Assert.Contains("<video id='v1Inner' width='300' height='250' autoplay>", html)

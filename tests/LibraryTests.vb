@@ -118,7 +118,7 @@ Public Class LibraryTests
         ' The libraries beside it are listed without default.lml too.
         Dim defaultLml As String = Path.Combine(libFolder, "default.lml")
         System.IO.File.Move(defaultLml, defaultLml & id)
-        s.Video.m_technologieflag = OBJFlv.TechoWindowsMediaPlayer
+        s.Video.m_technologieflag = OBJFlv.TechnoWindowsMediaPlayer
         Dim host As New TabHost(s)
         WhenActive(Sub(f)
                        SelectItem(f, "Anims " & id, 0)
@@ -131,7 +131,7 @@ Public Class LibraryTests
             System.IO.File.Move(defaultLml & id, defaultLml)
         End Try
         Assert.Equal(s.Kernel.ScnPath & "Videos\a.mov", s.Video.m_filename)
-        Assert.Equal(OBJFlv.TechoQuicktime, s.Video.m_technologieflag)
+        Assert.Equal(OBJFlv.TechnoQuicktime, s.Video.m_technologieflag)
         Assert.Contains("Read_Write Removable", System.IO.File.ReadAllText(anims))
         Assert.Equal(cutText, System.IO.File.ReadAllText(cut))
         host.Window.Close()

@@ -5,7 +5,7 @@ Public Class TabTests
     <Fact>
     Public Sub TabShowsTheSettingsAndEachControlChangesTheElementWithOneUndo()
         Dim s As New Site()
-        s.Video.m_technologieflag = OBJFlv.TechoWindowsMediaPlayer
+        s.Video.m_technologieflag = OBJFlv.TechnoWindowsMediaPlayer
         s.Video.m_loop = True
         s.Video.m_quality = 1
         s.Video.m_filename = "http://example.org/a.wmv"
@@ -17,7 +17,7 @@ Public Class TabTests
         Assert.Equal(0, s.Kernel.UndoCount)
 
         Find(host.Tab, "RadioHTML5Video").Checked = True
-        Assert.Equal(OBJFlv.TechoHTML5Video, s.Video.m_technologieflag)
+        Assert.Equal(OBJFlv.TechnoHTML5Video, s.Video.m_technologieflag)
         Assert.Equal(1, s.Kernel.UndoCount)
         Find(host.Tab, "chkControlBar").Checked = False
         Assert.False(s.Video.m_controlbar)
@@ -55,14 +55,14 @@ Public Class TabTests
     <Fact>
     Public Sub ChosenFileBecomesTheElementsFileAndItsExtensionPicksThePlayer()
         Dim s As New Site()
-        s.Video.m_technologieflag = OBJFlv.TechoWindowsMediaPlayer
+        s.Video.m_technologieflag = OBJFlv.TechnoWindowsMediaPlayer
         Dim host As New TabHost(s)
         Dim clip As String = s.MakeFile("in\clip.mov")
         Find(host.Tab, "txtFilename").Text = clip
         WhenActive(Sub(f) f.AcceptButton.PerformClick(), host.Window)
         host.Click("butFNSelUp")
         Assert.Equal(clip, s.Video.m_filename)
-        Assert.Equal(OBJFlv.TechoQuicktime, s.Video.m_technologieflag)
+        Assert.Equal(OBJFlv.TechnoQuicktime, s.Video.m_technologieflag)
         Assert.True(Find(host.Tab, "RadioQuickTime").Checked)
         host.Window.Close()
     End Sub
