@@ -92,14 +92,14 @@ Public Class TabVideo
                     ' RadioQuickTime_CheckedChanged, which sets m_technologieflag to 2 and pushes
                     ' its own undo entry.
                     RadioQuickTime.Checked = True
-                    m_video.CreateTechnologieObject(2)
+                    m_video.CreateTechnologieObject(OBJFlv.TechnoQuicktime)
                     m_video.m_technologieObject.PlayerCreate(Me.panPreview)
                 ElseIf (TypeFile = "MPG") Or (TypeFile = "MPEG") Then
                 Else
                     ' If the radio was not already checked, this raises RadioWMP_CheckedChanged,
                     ' which sets m_technologieflag to 1.
                     RadioWMP.Checked = True
-                    m_video.CreateTechnologieObject(1)
+                    m_video.CreateTechnologieObject(OBJFlv.TechnoWindowsMediaPlayer)
                     m_video.m_technologieObject.PlayerCreate(Me.panPreview)
                 End If
             End If
@@ -143,12 +143,12 @@ Public Class TabVideo
                 ' This uses the same extension rules as the library selection above.
                 If (TypeFile = "MP4") Or (TypeFile = "MOV") Then
                     RadioQuickTime.Checked = True
-                    m_video.CreateTechnologieObject(2)
+                    m_video.CreateTechnologieObject(OBJFlv.TechnoQuicktime)
                     m_video.m_technologieObject.PlayerCreate(Me.panPreview)
                 ElseIf (TypeFile = "MPG") Or (TypeFile = "MPEG") Then
                 Else
                     RadioWMP.Checked = True
-                    m_video.CreateTechnologieObject(1)
+                    m_video.CreateTechnologieObject(OBJFlv.TechnoWindowsMediaPlayer)
                     m_video.m_technologieObject.PlayerCreate(Me.panPreview)
                 End If
             End If
@@ -193,13 +193,13 @@ Public Class TabVideo
         ' Flags 0 to 3 map to Flash, Windows Media, QuickTime and HTML5. Any other value leaves
         ' the radios unchanged.
         Select Case m_video.m_technologieflag
-            Case 0
+            Case OBJFlv.TechnoFlashVideo
                 RadioFlashVideo.Checked = True
-            Case 1
+            Case OBJFlv.TechnoWindowsMediaPlayer
                 RadioWMP.Checked = True
-            Case 2
+            Case OBJFlv.TechnoQuicktime
                 RadioQuickTime.Checked = True
-            Case 3
+            Case OBJFlv.TechnoHTML5Video
                 RadioHTML5Video.Checked = True
         End Select
         '++++++++++++++++++++++++++   SelectPlayer() +++++++++++++++++++++
@@ -242,20 +242,20 @@ Public Class TabVideo
         ' If no radio is checked, idxPlayer stays 0 and the Flash player is created.
         Dim idxPlayer As Integer
         If RadioFlashVideo.Checked Then
-            idxPlayer = 0
+            idxPlayer = OBJFlv.TechnoFlashVideo
             ' Quality can be edited only for Flash.
             LabelQuality.Enabled = True
             ComboQuality.Enabled = True
         ElseIf RadioWMP.Checked Then
-            idxPlayer = 1
+            idxPlayer = OBJFlv.TechnoWindowsMediaPlayer
             LabelQuality.Enabled = False
             ComboQuality.Enabled = False
         ElseIf RadioQuickTime.Checked Then
-            idxPlayer = 2
+            idxPlayer = OBJFlv.TechnoQuicktime
             LabelQuality.Enabled = False
             ComboQuality.Enabled = False
         ElseIf RadioHTML5Video.Checked Then
-            idxPlayer = 3
+            idxPlayer = OBJFlv.TechnoHTML5Video
             LabelQuality.Enabled = False
             ComboQuality.Enabled = False
         End If
@@ -293,7 +293,7 @@ Public Class TabVideo
             ' The undo entry is pushed before the flag changes, so undo restores the previous
             ' player choice.
             m_kernel.PushUndoModifyObject(m_objwrp, False)
-            m_video.m_technologieflag = 0
+            m_video.m_technologieflag = OBJFlv.TechnoFlashVideo
             m_kernel.ReflectPropertyChange(m_objwrp.objectname)
         End If
     End Sub
@@ -302,7 +302,7 @@ Public Class TabVideo
         If RadioWMP.Checked Then
             SelectPlayer()
             m_kernel.PushUndoModifyObject(m_objwrp, False)
-            m_video.m_technologieflag = 1
+            m_video.m_technologieflag = OBJFlv.TechnoWindowsMediaPlayer
             m_kernel.ReflectPropertyChange(m_objwrp.objectname)
         End If
     End Sub
@@ -311,7 +311,7 @@ Public Class TabVideo
         If RadioQuickTime.Checked Then
             SelectPlayer()
             m_kernel.PushUndoModifyObject(m_objwrp, False)
-            m_video.m_technologieflag = 2
+            m_video.m_technologieflag = OBJFlv.TechnoQuicktime
             m_kernel.ReflectPropertyChange(m_objwrp.objectname)
         End If
     End Sub
@@ -320,7 +320,7 @@ Public Class TabVideo
         If RadioHTML5Video.Checked Then
             SelectPlayer()
             m_kernel.PushUndoModifyObject(m_objwrp, False)
-            m_video.m_technologieflag = 3
+            m_video.m_technologieflag = OBJFlv.TechnoHTML5Video
             m_kernel.ReflectPropertyChange(m_objwrp.objectname)
         End If
     End Sub
