@@ -60,9 +60,9 @@ Public Class FormSelectFlashVideo
     End Sub
     '
     Private Sub BuildImageList()
-        Dim ff As Categorie
-        Dim f As LibFlashVideo
-        Dim fi
+        Dim LibCat As Categorie
+        Dim LibItem As LibFlashVideo
+        Dim i As Integer
         Dim bitmap As System.Drawing.Bitmap
         '
         ImageList.Images.Clear()
@@ -71,14 +71,14 @@ Public Class FormSelectFlashVideo
         End If
         ' Collection indexes start at 1 while ListBox indexes start at 0. The list box rows are
         ' added in the same order as Categories, so the shifted index finds the same category.
-        ff = Categories.Item(ListBoxCategories.SelectedIndex + 1)
-        For fi = 1 To ff.ListObjects.Count
-            f = ff.ListObjects.Item(fi)
-            If f.Thumbnail = "" Then
+        LibCat = Categories.Item(ListBoxCategories.SelectedIndex + 1)
+        For i = 1 To LibCat.ListObjects.Count
+            LibItem = LibCat.ListObjects.Item(i)
+            If LibItem.Thumbnail = "" Then
                 bitmap = System.Drawing.Image.FromFile((apppath & "Lib\Materials\FlashVideos\notfound.bmp").Replace("\", IO.Path.DirectorySeparatorChar))
             Else
                 Try
-                    bitmap = System.Drawing.Image.FromFile(f.Thumbnail)
+                    bitmap = System.Drawing.Image.FromFile(LibItem.Thumbnail)
                 Catch ex As Exception
                     bitmap = System.Drawing.Image.FromFile((apppath & "Lib\Materials\FlashVideos\notfound.bmp").Replace("\", IO.Path.DirectorySeparatorChar))
                 End Try
@@ -91,18 +91,18 @@ Public Class FormSelectFlashVideo
             bitmap.Dispose()
             bitmap = Nothing
 
-        Next fi
+        Next i
     End Sub
     '
     Private Sub UpdateListCategories()
-        Dim ff As Categorie
+        Dim LibCat As Categorie
         Dim CategorySelected As String
 
         ListBoxCategories.Items.Clear()
         ListBoxCategories.BeginUpdate()
-        For Each ff In Categories
-            ListBoxCategories.Items.Add(ff.name)
-        Next ff
+        For Each LibCat In Categories
+            ListBoxCategories.Items.Add(LibCat.name)
+        Next LibCat
         ListBoxCategories.EndUpdate()
         '
         m_kernel.GetApplicationData("LMLDescription", CategorySelected)
@@ -115,82 +115,78 @@ Public Class FormSelectFlashVideo
     Private Sub UpdateListView()
         Dim objListView As System.Windows.Forms.ListViewItem
         Dim LibItem As LibFlashVideo
-        Dim ff As Categorie
-        Dim fi1 As Integer
-        Dim fi As Integer
+        Dim LibCat As Categorie
+        Dim i As Integer
         '
         ListView.Items.Clear()
         If ListBoxCategories.SelectedIndex < 0 Then
             Exit Sub
         End If
         '
-        ff = Categories.Item(ListBoxCategories.SelectedIndex + 1)
+        LibCat = Categories.Item(ListBoxCategories.SelectedIndex + 1)
         '
         ListView.BeginUpdate()
-        fi1 = ff.ListObjects.Count
-        For fi = 1 To fi1
-            LibItem = ff.ListObjects.Item(fi)
+        For i = 1 To LibCat.ListObjects.Count
+            LibItem = LibCat.ListObjects.Item(i)
             objListView = ListView.Items.Add(LibItem.Description)
             objListView.Tag = LibItem
             ' This assumes BuildImageList has already filled ImageList in the same item order, so
             ' BuildImageList must run before UpdateListView. Clip 1 uses image 0, clip 2 uses
             ' image 1.
-            objListView.ImageIndex = fi - 1
-        Next fi
+            objListView.ImageIndex = i - 1
+        Next i
         ListView.EndUpdate()
     End Sub
     '
     Private Sub LoadFile(ByVal libfilename As String)
         Dim libfile As System.IO.StreamReader
         Dim LibCat As Categorie
-        Dim s0 As String
-        Dim s1 As String
-        Dim s2 As String
-        Dim ci0, ci1, ci2 As Integer
+        Dim line As String
+        Dim catName As String
         Dim LibItem As LibFlashVideo
         '
         Try
             libfile = New System.IO.StreamReader(libfilename, System.Text.Encoding.UTF8)
-            s1 = libfile.ReadLine
-            s0 = s1.Trim
-            ' An empty file makes s1 Nothing, and Trim then throws into the outer Catch.
-            If s0 <> "Description {" Then
+            line = libfile.ReadLine
+            line = line.Trim
+            ' An empty file makes the line Nothing, and Trim then throws into the outer Catch.
+            If line <> "Description {" Then
                 libfile.Close()
                 Exit Sub
             End If
             '
-            s1 = libfile.ReadLine
-            s1 = s1.Trim
-            s2 = libfile.ReadLine
-            s2 = s2.Trim
+            catName = libfile.ReadLine
+            catName = catName.Trim
+            line = libfile.ReadLine
+            line = line.Trim
             ' Library files of other kinds are ignored.
-            If InStr(s2, "FlashVideos") <= 0 Then
+            If InStr(line, "FlashVideos") <= 0 Then
                 libfile.Close()
                 Exit Sub
             End If
             Dim read_only As Boolean = True
             Dim removable As Boolean = False
-            s2 = libfile.ReadLine
-            s2 = s2.Trim
+            line = libfile.ReadLine
+            line = line.Trim
             ' A category is read-only unless this flags line contains Read_Write.
-            If InStr(s2, "Read_Write") <> 0 Then
+            If InStr(line, "Read_Write") <> 0 Then
                 read_only = False
             End If
-            If InStr(s2, "Removable") <> 0 Then
+            If InStr(line, "Removable") <> 0 Then
                 removable = True
             End If
-            Dim s3 As String = libfile.ReadLine
-            s3 = s3.Trim
+            Dim catThumbnail As String = libfile.ReadLine
+            catThumbnail = catThumbnail.Trim
             ' A header without a thumbnail line is treated as NULL.
-            If s3 = "}" Then
-                s3 = "NULL"
+            If catThumbnail = "}" Then
+                catThumbnail = "NULL"
             End If
-            s3 = LMWebCreatorCommon.PathUtilities.FileToAbsolutePath(apppath, s3)
+            catThumbnail = LMWebCreatorCommon.PathUtilities.FileToAbsolutePath(apppath, catThumbnail)
 
             While Not libfile.EndOfStream
-                s0 = libfile.ReadLine
-                s0 = s0.Trim
-                If s0 = "FlashVideos {" Then
+                line = libfile.ReadLine
+                line = line.Trim
+                If line = "FlashVideos {" Then
                     Exit While
                 End If
             End While
@@ -200,37 +196,37 @@ Public Class FormSelectFlashVideo
                 Exit Sub
             End If
             LibCat = New Categorie
-            LibCat.name = s1
+            LibCat.name = catName
             LibCat.read_only = read_only
             LibCat.removable = removable
             LibCat.Filename = libfilename
-            LibCat.Thumbnail = s3
+            LibCat.Thumbnail = catThumbnail
             '
             LibCat.ListObjects = New Collection
             ' Collection keys must be unique and are case-insensitive. A second category with the
             ' same name throws, the outer Catch swallows it, and that file adds nothing.
-            Categories.Add(LibCat, s1)
+            Categories.Add(LibCat, catName)
             While Not libfile.EndOfStream
                 LibItem = New LibFlashVideo
-                s2 = libfile.ReadLine
-                s2 = s2.Trim
+                line = libfile.ReadLine
+                line = line.Trim
                 ' A "}" in the middle of an item ends the list, and that partial item is dropped.
-                If s2 = "}" Then
+                If line = "}" Then
                     Exit While
                 End If
-                LibItem.Description = s2
+                LibItem.Description = line
                 ' NULL stands for an empty value, matching SaveLibFiles. A clip literally named
                 ' NULL therefore loads with an empty name.
                 If LibItem.Description = "NULL" Then
                     LibItem.Description = ""
                 End If
                 '
-                s2 = libfile.ReadLine
-                s2 = s2.Trim
-                If s2 = "}" Then
+                line = libfile.ReadLine
+                line = line.Trim
+                If line = "}" Then
                     Exit While
                 End If
-                LibItem.Thumbnail = s2
+                LibItem.Thumbnail = line
                 If LibItem.Thumbnail = "NULL" Then
                     LibItem.Thumbnail = ""
                 End If
@@ -243,9 +239,9 @@ Public Class FormSelectFlashVideo
                 Try
                     ' This reads the blank line that SaveLibFiles writes after each item, or the
                     ' closing "}".
-                    s2 = libfile.ReadLine
-                    s2 = s2.Trim
-                    If s2 = "}" Then
+                    line = libfile.ReadLine
+                    line = line.Trim
+                    If line = "}" Then
                         Exit While
                     End If
                     '
@@ -265,7 +261,7 @@ Public Class FormSelectFlashVideo
     End Sub 'LoadFile
     '
     Private Sub LoadLibFiles()
-        Dim s0 As String
+        Dim lml As String
         Dim files As String()
         '
         Categories = New Collection
@@ -274,10 +270,10 @@ Public Class FormSelectFlashVideo
         '
         Try
             files = System.IO.Directory.GetFiles(apppath & "Lib\", "*.lml")
-            For Each s0 In files
+            For Each lml In files
                 ' Skipped so that default.lml is not loaded a second time.
-                If Not s0.ToLower.EndsWith("default.lml") Then
-                    LoadFile(s0)
+                If Not lml.ToLower.EndsWith("default.lml") Then
+                    LoadFile(lml)
                 End If
             Next
         Catch
@@ -288,11 +284,9 @@ Public Class FormSelectFlashVideo
     End Sub 'LoadLibFiles
     '
     Private Sub SaveLibFiles()
-        Dim Libfile As String
-        Dim filename As String
-        Dim ci0, ci1, ci11, ci2 As Integer
-        Dim f As LibFlashVideo
-        Dim s0 As String
+        Dim i As Integer
+        Dim LibItem As LibFlashVideo
+        Dim relPath As String
         Dim LibCat As Categorie
         '
         If Categories Is Nothing Then
@@ -302,44 +296,41 @@ Public Class FormSelectFlashVideo
         For Each LibCat In Categories
             ' Only Read_Write categories are rewritten, and Removable is written back with them.
             If LibCat.read_only = False Then
-                filename = LibCat.Filename
-                Libfile = filename
                 '
-                Dim sr As New System.IO.StreamWriter(Libfile, False, System.Text.Encoding.UTF8)
-                sr.Write("Description {" & Chr(13) & Chr(10))
-                sr.Write(LibCat.name & Chr(13) & Chr(10))
-                sr.Write("FlashVideos" & Chr(13) & Chr(10))
-                sr.Write("Read_Write" & If(LibCat.removable, " Removable", "") & Chr(13) & Chr(10))
-                sr.Write(LibCat.Thumbnail & Chr(13) & Chr(10))
-                sr.Write("}" & Chr(13) & Chr(10) & Chr(13) & Chr(10))
+                Dim writer As New System.IO.StreamWriter(LibCat.Filename, False, System.Text.Encoding.UTF8)
+                writer.Write("Description {" & Chr(13) & Chr(10))
+                writer.Write(LibCat.name & Chr(13) & Chr(10))
+                writer.Write("FlashVideos" & Chr(13) & Chr(10))
+                writer.Write("Read_Write" & If(LibCat.removable, " Removable", "") & Chr(13) & Chr(10))
+                writer.Write(LibCat.Thumbnail & Chr(13) & Chr(10))
+                writer.Write("}" & Chr(13) & Chr(10) & Chr(13) & Chr(10))
                 '
-                sr.Write("FlashVideos {" & Chr(13) & Chr(10))
-                ci11 = LibCat.ListObjects.Count
-                For ci2 = 1 To ci11
-                    f = LibCat.ListObjects.Item(ci2)
+                writer.Write("FlashVideos {" & Chr(13) & Chr(10))
+                For i = 1 To LibCat.ListObjects.Count
+                    LibItem = LibCat.ListObjects.Item(i)
                     '
-                    If f.Description = "" Then
-                        sr.Write("NULL" & Chr(13) & Chr(10))
+                    If LibItem.Description = "" Then
+                        writer.Write("NULL" & Chr(13) & Chr(10))
                     Else
-                        sr.Write(f.Description & Chr(13) & Chr(10))
+                        writer.Write(LibItem.Description & Chr(13) & Chr(10))
                     End If
                     '
-                    If f.Thumbnail = "" Then
-                        sr.Write("NULL" & Chr(13) & Chr(10))
+                    If LibItem.Thumbnail = "" Then
+                        writer.Write("NULL" & Chr(13) & Chr(10))
                     Else
                         ' Paths are stored relative to apppath. LoadFile makes them absolute
                         ' again.
-                        s0 = LMWebCreatorCommon.PathUtilities.FileToRelatifPath(apppath, f.Thumbnail)
-                        sr.Write(s0 & Chr(13) & Chr(10))
+                        relPath = LMWebCreatorCommon.PathUtilities.FileToRelatifPath(apppath, LibItem.Thumbnail)
+                        writer.Write(relPath & Chr(13) & Chr(10))
                     End If
                     '
-                    s0 = LMWebCreatorCommon.PathUtilities.FileToRelatifPath(apppath, f.Filename)
-                    sr.Write(s0 & Chr(13) & Chr(10))
+                    relPath = LMWebCreatorCommon.PathUtilities.FileToRelatifPath(apppath, LibItem.Filename)
+                    writer.Write(relPath & Chr(13) & Chr(10))
                     ' This blank separator is what LoadFile reads after each item.
-                    sr.Write(Chr(13) & Chr(10))
-                Next ci2
-                sr.Write("}" & Chr(13) & Chr(10))
-                sr.Close()
+                    writer.Write(Chr(13) & Chr(10))
+                Next i
+                writer.Write("}" & Chr(13) & Chr(10))
+                writer.Close()
             End If
         Next
 
@@ -353,7 +344,6 @@ Public Class FormSelectFlashVideo
     '
     Private Sub butOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butOK.Click
         Dim item As System.Windows.Forms.ListViewItem
-        Dim fi As Integer
         Dim libitem As LibFlashVideo
         Dim dest As String
         '
