@@ -298,38 +298,38 @@ Public Class FormSelectFlashVideo
             If LibCat.read_only = False Then
                 '
                 Dim writer As New System.IO.StreamWriter(LibCat.Filename, False, System.Text.Encoding.UTF8)
-                writer.Write("Description {" & Chr(13) & Chr(10))
-                writer.Write(LibCat.name & Chr(13) & Chr(10))
-                writer.Write("FlashVideos" & Chr(13) & Chr(10))
-                writer.Write("Read_Write" & If(LibCat.removable, " Removable", "") & Chr(13) & Chr(10))
-                writer.Write(LibCat.Thumbnail & Chr(13) & Chr(10))
-                writer.Write("}" & Chr(13) & Chr(10) & Chr(13) & Chr(10))
+                writer.Write("Description {" & vbCrLf)
+                writer.Write(LibCat.name & vbCrLf)
+                writer.Write("FlashVideos" & vbCrLf)
+                writer.Write("Read_Write" & If(LibCat.removable, " Removable", "") & vbCrLf)
+                writer.Write(LibCat.Thumbnail & vbCrLf)
+                writer.Write("}" & vbCrLf & vbCrLf)
                 '
-                writer.Write("FlashVideos {" & Chr(13) & Chr(10))
+                writer.Write("FlashVideos {" & vbCrLf)
                 For i = 1 To LibCat.ListObjects.Count
                     LibItem = LibCat.ListObjects.Item(i)
                     '
                     If LibItem.Description = "" Then
-                        writer.Write("NULL" & Chr(13) & Chr(10))
+                        writer.Write("NULL" & vbCrLf)
                     Else
-                        writer.Write(LibItem.Description & Chr(13) & Chr(10))
+                        writer.Write(LibItem.Description & vbCrLf)
                     End If
                     '
                     If LibItem.Thumbnail = "" Then
-                        writer.Write("NULL" & Chr(13) & Chr(10))
+                        writer.Write("NULL" & vbCrLf)
                     Else
                         ' Paths are stored relative to apppath. LoadFile makes them absolute
                         ' again.
                         relPath = LMWebCreatorCommon.PathUtilities.FileToRelatifPath(apppath, LibItem.Thumbnail)
-                        writer.Write(relPath & Chr(13) & Chr(10))
+                        writer.Write(relPath & vbCrLf)
                     End If
                     '
                     relPath = LMWebCreatorCommon.PathUtilities.FileToRelatifPath(apppath, LibItem.Filename)
-                    writer.Write(relPath & Chr(13) & Chr(10))
+                    writer.Write(relPath & vbCrLf)
                     ' This blank separator is what LoadFile reads after each item.
-                    writer.Write(Chr(13) & Chr(10))
+                    writer.Write(vbCrLf)
                 Next i
-                writer.Write("}" & Chr(13) & Chr(10))
+                writer.Write("}" & vbCrLf)
                 writer.Close()
             End If
         Next
