@@ -81,14 +81,14 @@ Public Class FormSelectAnim
         ImageList.Images.Clear()
         If ListBoxCategories.SelectedIndex < 0 Then Exit Sub
 
-        Dim i As Object
-        Dim CatIndex As Categorie
+        Dim i As Integer
+        Dim cat As Categorie
         ' Collection is 1-based, so list index 0 maps to item 1.
-        CatIndex = Categories.Item(ListBoxCategories.SelectedIndex + 1)
+        cat = Categories.Item(ListBoxCategories.SelectedIndex + 1)
 
-        For i = 1 To CatIndex.ListObjects.Count
+        For i = 1 To cat.ListObjects.Count
             Dim obj As LibAnim
-            obj = CatIndex.ListObjects.Item(i)
+            obj = cat.ListObjects.Item(i)
             Dim img As Bitmap
             If obj.Thumbnail = "" Then
                 img = Bitmap.FromFile((apppath & "Lib\Materials\Anims\notfound.bmp").Replace("\", IO.Path.DirectorySeparatorChar))
@@ -132,14 +132,14 @@ Public Class FormSelectAnim
 
         Dim lvitem As ListViewItem
         Dim i As Integer
-        Dim CatIndex As Categorie
+        Dim cat As Categorie
         ' Collection is 1-based, so list index 0 maps to item 1.
-        CatIndex = Categories.Item(ListBoxCategories.SelectedIndex + 1)
+        cat = Categories.Item(ListBoxCategories.SelectedIndex + 1)
 
         ListView.BeginUpdate()
-        For i = 1 To CatIndex.ListObjects.Count
+        For i = 1 To cat.ListObjects.Count
             Dim obj As LibAnim
-            obj = CatIndex.ListObjects.Item(i)
+            obj = cat.ListObjects.Item(i)
             lvitem = ListView.Items.Add(obj.Description)
             lvitem.Tag = obj
             ' The image index relies on BuildImageList having added one image per item in the same
@@ -156,25 +156,25 @@ Public Class FormSelectAnim
     ''' match are ignored.
     ''' </summary>
     Private Sub LoadFile(ByVal libfilename As String)
-        Dim FrameWork As StreamReader = Nothing
+        Dim reader As StreamReader = Nothing
         Dim cat As Categorie = Nothing
 
         Try
-            FrameWork = New StreamReader(libfilename, System.Text.Encoding.UTF8)
+            reader = New StreamReader(libfilename, System.Text.Encoding.UTF8)
             Dim buf As String
-            buf = FrameWork.ReadLine
+            buf = reader.ReadLine
             buf = buf.Trim
             If buf <> "Description {" Then
-                FrameWork.Close()
+                reader.Close()
                 Exit Sub
             End If
             Dim slab As String
             Dim slab2 As String
-            slab = FrameWork.ReadLine.Trim
-            slab2 = FrameWork.ReadLine.Trim
+            slab = reader.ReadLine.Trim
+            slab2 = reader.ReadLine.Trim
 
             If InStr(slab2, "Anims") <= 0 Then
-                FrameWork.Close()
+                reader.Close()
                 Exit Sub
             End If
 
@@ -182,7 +182,7 @@ Public Class FormSelectAnim
             ro = True
             re = False
 
-            slab2 = FrameWork.ReadLine.Trim
+            slab2 = reader.ReadLine.Trim
 
             ' The library stays read-only unless the flags line says Read_Write; only writable
             ' libraries are saved back.
@@ -196,7 +196,7 @@ Public Class FormSelectAnim
 
             Dim category_thumbnail As String
 
-            category_thumbnail = FrameWork.ReadLine.Trim
+            category_thumbnail = reader.ReadLine.Trim
             ' A header with no thumbnail line goes straight to "}", which is treated as NULL.
             If category_thumbnail = "}" Then
                 category_thumbnail = "NULL"
@@ -205,16 +205,16 @@ Public Class FormSelectAnim
 
 
             buf = ""
-            While FrameWork.EndOfStream = False
-                buf = FrameWork.ReadLine.Trim
+            While reader.EndOfStream = False
+                buf = reader.ReadLine.Trim
                 If buf = "Anims {" Then
                     Exit While
                 End If
             End While
 
             ' A file with no "Anims {" block, or with nothing after it, adds no category.
-            If FrameWork.EndOfStream = True Then
-                FrameWork.Close()
+            If reader.EndOfStream = True Then
+                reader.Close()
                 Exit Sub
             End If
 
@@ -230,9 +230,9 @@ Public Class FormSelectAnim
             Categories.Add(cat, slab)
 
             Dim objlab As LibAnim
-            While FrameWork.EndOfStream = False
+            While reader.EndOfStream = False
                 objlab = New LibAnim
-                slab = FrameWork.ReadLine.Trim
+                slab = reader.ReadLine.Trim
                 If slab = "}" Then
                     Exit While
                 End If
@@ -241,7 +241,7 @@ Public Class FormSelectAnim
                     objlab.Description = ""
                 End If
 
-                slab = FrameWork.ReadLine.Trim
+                slab = reader.ReadLine.Trim
                 If slab = "}" Then
                     Exit While
                 End If
@@ -254,14 +254,14 @@ Public Class FormSelectAnim
                 'Objlab thumnail is a filename
                 objlab.Thumbnail = PathUtilities.FileToAbsolutePath(apppath, objlab.Thumbnail)
 
-                objlab.Filename = PathUtilities.FileToAbsolutePath(apppath, FrameWork.ReadLine.Trim)
+                objlab.Filename = PathUtilities.FileToAbsolutePath(apppath, reader.ReadLine.Trim)
 
 
                 ' The line after each item is its separator; "}" there ends the list, and reading
                 ' past the end of the file also ends it.
                 cat.ListObjects.Add(objlab)
 				Try
-					slab = FrameWork.ReadLine.Trim
+					slab = reader.ReadLine.Trim
 					If slab = "}" Then
 						Exit While
 					End If
@@ -276,7 +276,7 @@ Public Class FormSelectAnim
 		End Try
 
 
-        If FrameWork IsNot Nothing Then FrameWork.Close()
+        If reader IsNot Nothing Then reader.Close()
     End Sub
 
     Private Sub LoadLibFiles()
@@ -312,46 +312,43 @@ Public Class FormSelectAnim
         Dim cat As Categorie
         For Each cat In Categories
             If Not cat.read_only Then
-                Dim framework As StreamWriter
-                Dim libfile As String
-                libfile = cat.Filename
-				framework = New StreamWriter(libfile, False, System.Text.Encoding.UTF8)
-                framework.Write("Description {" & vbCrLf)
-                framework.Write(cat.name & vbCrLf)
-                framework.Write("Anims" & vbCrLf)
-                framework.Write("Read_Write" & If(cat.removable, " Removable", "") & vbCrLf)
-                framework.Write(cat.Thumbnail & vbCrLf)
-                framework.Write("}" & vbCrLf)
-                framework.Write(vbCrLf)
-                framework.Write("Anims {" & vbCrLf)
-                Dim i, num As Integer
-                num = cat.ListObjects.Count
+                Dim writer As StreamWriter
+				writer = New StreamWriter(cat.Filename, False, System.Text.Encoding.UTF8)
+                writer.Write("Description {" & vbCrLf)
+                writer.Write(cat.name & vbCrLf)
+                writer.Write("Anims" & vbCrLf)
+                writer.Write("Read_Write" & If(cat.removable, " Removable", "") & vbCrLf)
+                writer.Write(cat.Thumbnail & vbCrLf)
+                writer.Write("}" & vbCrLf)
+                writer.Write(vbCrLf)
+                writer.Write("Anims {" & vbCrLf)
+                Dim i As Integer
                 Dim rel As String
 
-                For i = 1 To num
+                For i = 1 To cat.ListObjects.Count
                     Dim obj As LibAnim
                     obj = cat.ListObjects.Item(i)
                     If obj.Description = "" Then
-                        framework.Write("NULL" & vbCrLf)
+                        writer.Write("NULL" & vbCrLf)
                     Else
-                        framework.Write(obj.Description & vbCrLf)
+                        writer.Write(obj.Description & vbCrLf)
                     End If
                     If obj.Thumbnail = "" Then
-                        framework.Write("NULL" & vbCrLf)
+                        writer.Write("NULL" & vbCrLf)
                     Else
 
                         'thumbnail is a filename 
                         rel = PathUtilities.FileToRelatifPath(apppath, obj.Thumbnail)
-                        framework.Write(rel & vbCrLf)
+                        writer.Write(rel & vbCrLf)
 
                     End If
 
                     rel = PathUtilities.FileToRelatifPath(apppath, obj.Filename)
-                    framework.Write(rel & vbCrLf)
-                    framework.Write(vbCrLf)
+                    writer.Write(rel & vbCrLf)
+                    writer.Write(vbCrLf)
                 Next
-                framework.Write("}" & vbCrLf)
-                framework.Close()
+                writer.Write("}" & vbCrLf)
+                writer.Close()
             End If
         Next
 
@@ -364,10 +361,6 @@ Public Class FormSelectAnim
     End Sub
 
     Private Sub butOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butOK.Click
-		Dim m_ResMan As System.Resources.ResourceManager
-
-        m_ResMan = New System.Resources.ResourceManager("BrisaRo.strings", [GetType]().Assembly)
-
         ' Exactly one item must be selected; Ctrl+A can select several.
         If ListView.SelectedIndices.Count <> 1 Then
             MsgBox(m_ResMan.GetString("RES_MUST_SINGLE_SEL"), MsgBoxStyle.Exclamation, m_ResMan.GetString("RES_ERROR"))
