@@ -23,7 +23,7 @@ Public Class TabVideo
         m_kernel.GetAppliactionLanguage(sLangue)
         ' The application language must contain a dash, because s1(1) is read without a check;
         ' "fr-FR" gives lang "fr" and slang "FR".
-        s1 = sLangue.Split(CChar("-"))
+        s1 = sLangue.Split("-"c)
         lang = s1(0)
         slang = s1(1)
         InitializeComponent()
@@ -70,18 +70,18 @@ Public Class TabVideo
             End Using
             ChangeFilenameInForm()
         Else
-            Dim s_QTown As String
+            Dim s_anim As String
             Using frmSelAnim As New FormSelectAnim(m_kernel)
                 If frmSelAnim.ShowDialog(System.Windows.Forms.Application.OpenForms.Item(0)) <> DialogResult.OK Then Exit Sub
                 If frmSelAnim.AnimSelect Is Nothing Then Exit Sub
-                s_QTown = frmSelAnim.AnimSelect.Filename
+                s_anim = frmSelAnim.AnimSelect.Filename
             End Using
             m_kernel.PushUndoModifyObject(m_objwrp, False)
-            m_video.m_filename = s_QTown
+            m_video.m_filename = s_anim
             ' InStrRev gives 0 when there is no dot, and then Mid$ takes the whole name. For
             ' "clip.mov", idx is 5 and Mid$(s, 6, 3) gives "mov".
-            Dim idx As Integer = InStrRev(s_QTown, ".")
-            Dim TypeFile As String = Mid$(s_QTown, idx + 1, Len(s_QTown) - idx)
+            Dim idx As Integer = InStrRev(s_anim, ".")
+            Dim TypeFile As String = Mid$(s_anim, idx + 1, Len(s_anim) - idx)
             If Not TypeFile Is Nothing Then
                 TypeFile = UCase$(TypeFile)
                 ' MP4 and MOV switch to QuickTime (2), MPG and MPEG keep the current player, and
@@ -269,12 +269,12 @@ Public Class TabVideo
 
     Private Sub butUrl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butUrl.Click
         Dim s_url As String
-        Using frmUperUrl As New LMWebCreatorKernelRes11.FormURL(m_kernel)
+        Using frmUrl As New LMWebCreatorKernelRes11.FormURL(m_kernel)
             ' The dialog is prefilled only when the current name has no backslash.
-            If txtFilename.Text.IndexOf("\") = -1 Then frmUperUrl.txtURL.Text = txtFilename.Text
-            frmUperUrl.ShowDialog(Application.OpenForms.Item(0))
-            If Not frmUperUrl.DialogResult = Windows.Forms.DialogResult.OK Then Exit Sub
-            s_url = frmUperUrl.txtURL.Text
+            If txtFilename.Text.IndexOf("\") = -1 Then frmUrl.txtURL.Text = txtFilename.Text
+            frmUrl.ShowDialog(Application.OpenForms.Item(0))
+            If Not frmUrl.DialogResult = Windows.Forms.DialogResult.OK Then Exit Sub
+            s_url = frmUrl.txtURL.Text
         End Using
         If s_url = "" Then Exit Sub
         ' An unchanged address creates no undo entry.
