@@ -141,7 +141,7 @@ Public Class OBJFlv
         Else
             filenameinscn = m_kernel.FileToRelatifPath(m_filename)
         End If
-        fio.WriteString((filenameinscn))
+        fio.WriteString(filenameinscn)
         ' In VB CInt(True) is -1, so negating gives 1. For example autostart on, control bar on,
         ' context menu off and quality 2 gives "1 1 0 2".
         fio.WriteString(-CInt(m_autostart) & " " & -CInt(m_controlbar) & " " & -CInt(m_contextmenu) & " " & m_quality)
