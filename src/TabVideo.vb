@@ -19,13 +19,13 @@ Public Class TabVideo
         m_video = objmanage
         m_objwrp = obj
         m_objwrp.GetKernel(m_kernel)
-        Dim sLangue, s1() As String
+        Dim sLangue, langParts() As String
         m_kernel.GetAppliactionLanguage(sLangue)
-        ' The application language must contain a dash, because s1(1) is read without a check;
-        ' "fr-FR" gives lang "fr" and slang "FR".
-        s1 = sLangue.Split("-"c)
-        lang = s1(0)
-        slang = s1(1)
+        ' The application language must contain a dash, because its second part is read without a
+        ' check; "fr-FR" gives lang "fr" and slang "FR".
+        langParts = sLangue.Split("-"c)
+        lang = langParts(0)
+        slang = langParts(1)
         InitializeComponent()
         ' Desktop projects hide the name panel, and mobile projects hide the library button.
         If CoreCtx.IsMobile = False Then
