@@ -74,7 +74,7 @@ Namespace LMHypKernelWrp11
             If Not IO.File.Exists(filename) Then Return
             Dim dest As String = ScnPath & folder & "\" & New IO.FileInfo(filename).Name
             IO.Directory.CreateDirectory(ScnPath & folder)
-            If Not String.Equals(IO.Path.GetFullPath(filename), IO.Path.GetFullPath(dest)) Then IO.File.Copy(filename, dest, True)
+            If Not String.Equals(IO.Path.GetFullPath(filename), IO.Path.GetFullPath(dest), StringComparison.OrdinalIgnoreCase) Then IO.File.Copy(filename, dest, True)
         End Sub
 
         Public Sub PushUndoModifyObject(ByVal obj As CLMObject, ByVal flag As Boolean)
